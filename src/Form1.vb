@@ -1,0 +1,4 @@
+Partial Public Class Form1
+
+
+End Class
