@@ -1,4 +1,13 @@
 Module DomainMode
+    ''' <summary>
+    ''' The values that Mode returns.
+    ''' </summary>
+    Public Enum eDomainMode
+        DM_NATIVE
+        DM_MIXED
+        DM_NT4
+    End Enum
+
     'Checks for Domain mode 
     Public Function Mode(ByRef DomainName As String) As Short
         Dim root As ActiveDs.IADs

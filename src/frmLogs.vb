@@ -12,7 +12,7 @@ Public Class frmLogs
             RET = MessageBoxEx.Show("Are you sure you want to delete the log file ?", "Delete Log File", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
             If RET = DialogResult.Yes Then
                 ' Kill throws if the file does not exist, so the status bar then reports an error.
-                Kill(DBPATH & LOG_FILE)
+                Kill(LOG_Path & LOG_FILE)
                 frmMain.Instance.lbStatus.Text = "Log file deleted."
                 
             End If
