@@ -38,6 +38,7 @@ Partial Class frmPasswordChange
         Me.AcceptButton = Me.OK_Button
         Me.CancelButton = Me.Cancel_Button
         Me.ClientSize = New System.Drawing.Size(300, 80)
+        Me.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label1, Me.txtPassword, Me.OK_Button, Me.Cancel_Button})
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
         Me.MaximizeBox = False
         Me.MinimizeBox = False
