@@ -49,6 +49,14 @@ Partial Public Class frmMain
             Me.Text = TITLE_TEXT & " - Unregistered Version."
         End If
 
+        ' The Exchange steps run through one PowerShell runspace, kept for the whole run.
+        Try
+            objPS = New PowerShell
+            PS_VERSION = True
+        Catch ex As Exception
+            PS_VERSION = False
+        End Try
+
         GetDomainNames()
 
         ' One instance for each window; two names that stand for one window share it.
