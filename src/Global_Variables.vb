@@ -238,10 +238,10 @@ Module Global_Variables
     Public PSWD As String = ""
     Public strPath As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.CodeBase)
     ''' <summary>
-    ''' CodeBase is a URI, so GetDirectoryName leaves a 6-character "file:\" prefix; for example
-    ''' "file:\C:\Apps\UAM" becomes "C:\Apps\UAM\Settings.xml".
+    ''' CodeBase is a URI, so its local path names the program's folder on Windows and under Mono;
+    ''' for example "file:///C:/Apps/UAM/UAM.exe" gives "C:\Apps\UAM\Settings.xml".
     ''' </summary>
-    Public strXMLFile As String = strPath.Substring(6, strPath.Length - 6) & "\Settings.xml"
+    Public strXMLFile As String = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(New Uri(System.Reflection.Assembly.GetExecutingAssembly.CodeBase).LocalPath), "Settings.xml")
     Public Delete_UserProfile As String = ""
     Public Import_AD_Property As Boolean = False
     Public AD_Property As String = ""

@@ -23,11 +23,11 @@ Module LogFile
 
     Function WriteErrorLog(ByVal msg As String) As Boolean
         ' The default is DBPATH. "APPPATH" in any letter case is replaced by the application
-        ' folder, and the value is then joined directly to Import.err.
+        ' folder and a separator, and the value is then joined directly to Import.err.
         Dim Log_FILE_path As String = Read_XML_Value(strXMLFile, "Settings/Preferences", "ErrorLogFilePath", DBPATH)
         Dim log As IO.StreamWriter = Nothing
         Try
-            If Log_FILE_path.ToUpper = "APPPATH" Then Log_FILE_path = My.Application.Info.DirectoryPath
+            If Log_FILE_path.ToUpper = "APPPATH" Then Log_FILE_path = My.Application.Info.DirectoryPath & IO.Path.DirectorySeparatorChar
             log = New IO.StreamWriter(Log_FILE_path & "Import.err", True)
 
             log.WriteLine(msg)
