@@ -26,9 +26,10 @@ Partial Public Class frmMain
 
     Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Callers append DBPATH & "UAM.mdb;..." to strProvider, and join DBPATH and LOG_Path to
-        ' file names directly, so both folders end with a separator.
+        ' file names directly, so both folders end with a separator. The database and the log
+        ' are kept in the program's folder, beside Settings.xml.
         strProvider = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source="
-        DBPATH = My.Application.Info.DirectoryPath & Path.DirectorySeparatorChar
+        DBPATH = Path.GetDirectoryName(strXMLFile) & Path.DirectorySeparatorChar
         LOG_Path = DBPATH
         LOG_FILE = "UAM.log"
         Logging = Val(Read_XML_Value(strXMLFile, "Settings/Preferences", "Logging", "1"))
