@@ -46,16 +46,11 @@ Friend Module DirectoryStore
     ' Attribute syntaxes that are not plain strings (what the schema would tell a real server).
     Private ReadOnly IntAttrs As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {
         "userAccountControl", "groupType", "primaryGroupID", "nTMixedDomain", "msDS-Behavior-Version",
-        "systemFlags", "badPwdCount", "logonCount", "domainFunctionality", "forestFunctionality",
-        "domainControllerFunctionality", "supportedLDAPVersion"}
+        "systemFlags", "badPwdCount"}
     Private ReadOnly LongAttrs As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {
-        "lastLogon", "lastLogonTimestamp", "pwdLastSet", "lockoutTime", "accountExpires", "badPasswordTime"}
+        "lastLogon", "pwdLastSet", "lockoutTime"}
     Private ReadOnly BinaryAttrs As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {
         "objectGUID", "objectSid", "logonHours"}
-    Private ReadOnly BoolAttrs As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {
-        "isSynchronized", "isGlobalCatalogReady", "isCriticalSystemObject"}
-    Private ReadOnly DateAttrs As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {
-        "whenCreated", "whenChanged"}
     ''' <summary>Attributes the server works out itself; they are never stored.</summary>
     Friend ReadOnly Computed As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {
         "distinguishedName", "name", "memberOf", "ADsPath"}
@@ -69,11 +64,12 @@ Friend Module DirectoryStore
     End Function
 
     ''' <summary>
-    ''' The store file: UAM_DOMAIN_STORE, else domain.ldif beside this assembly.
+    ''' The store file: UAM_DOMAIN_STORE, else domain.ldif beside this assembly (where it was
+    ''' loaded from, also when a test runner runs a shadow copy).
     ''' </summary>
     Friend Function StorePath() As String
         Dim p As String = Environment.GetEnvironmentVariable("UAM_DOMAIN_STORE")
-        If String.IsNullOrEmpty(p) Then p = Path.Combine(Path.GetDirectoryName(GetType(DirEntry).Assembly.Location), "domain.ldif")
+        If String.IsNullOrEmpty(p) Then p = Path.Combine(Path.GetDirectoryName(New Uri(GetType(DirEntry).Assembly.CodeBase).LocalPath), "domain.ldif")
         Return p
     End Function
 
@@ -313,8 +309,6 @@ Friend Module DirectoryStore
         If s Is Nothing Then Return raw
         If IntAttrs.Contains(attr) Then Return Integer.Parse(s, CultureInfo.InvariantCulture)
         If LongAttrs.Contains(attr) Then Return Long.Parse(s, CultureInfo.InvariantCulture)
-        If BoolAttrs.Contains(attr) Then Return s.ToUpperInvariant() = "TRUE"
-        If DateAttrs.Contains(attr) Then Return DateTime.ParseExact(s, "yyyyMMddHHmmss.0Z", CultureInfo.InvariantCulture, DateTimeStyles.AdjustToUniversal Or DateTimeStyles.AssumeUniversal)
         Return s
     End Function
 
@@ -322,7 +316,6 @@ Friend Module DirectoryStore
     Friend Function ToRaw(ByVal attr As String, ByVal value As Object) As Object
         If TypeOf value Is Byte() Then Return value
         If TypeOf value Is Boolean Then Return If(CBool(value), "TRUE", "FALSE")
-        If TypeOf value Is DateTime Then Return CDate(value).ToUniversalTime().ToString("yyyyMMddHHmmss.0Z", CultureInfo.InvariantCulture)
         Dim s As String = Convert.ToString(value, CultureInfo.InvariantCulture)
         Dim n As Long
         If (IntAttrs.Contains(attr) OrElse LongAttrs.Contains(attr)) AndAlso Not Long.TryParse(s, NumberStyles.Integer, CultureInfo.InvariantCulture, n) Then
@@ -336,15 +329,12 @@ Friend Module DirectoryStore
     ''' <summary>Replaces the values of attributes of an entry (no values removes the attribute) and saves.</summary>
     Friend Sub Modify(ByVal dn As String, ByVal changes As Dictionary(Of String, List(Of Object)))
         Dim e As DirEntry = Need(dn)
-        For Each kv As KeyValuePair(Of String, List(Of Object)) In changes
-            If Computed.Contains(kv.Key) Then Continue For
-            If kv.Value.Count = 0 Then
-                e.Attrs.Remove(kv.Key)
-            Else
-                e.Attrs(kv.Key) = kv.Value.Select(Function(v) ToRaw(kv.Key, v)).ToList()
-            End If
+        ' Every value is converted before any is applied, so a refused one changes nothing.
+        Dim raw As Dictionary(Of String, List(Of Object)) = changes.Where(Function(kv) Not Computed.Contains(kv.Key)) _
+            .ToDictionary(Function(kv) kv.Key, Function(kv) kv.Value.Select(Function(v) ToRaw(kv.Key, v)).ToList())
+        For Each kv As KeyValuePair(Of String, List(Of Object)) In raw
+            If kv.Value.Count = 0 Then e.Attrs.Remove(kv.Key) Else e.Attrs(kv.Key) = kv.Value
         Next
-        e.Attrs("whenChanged") = New List(Of Object) From {ToRaw("whenChanged", DateTime.UtcNow)}
         Save()
     End Sub
 
@@ -364,19 +354,18 @@ Friend Module DirectoryStore
             Throw AdsError(E_ACCOUNT_EXISTS, "The account already exists.")
         End If
         Dim schema As String = RootDse().First("schemaNamingContext")
-        Dim defaults As New List(Of KeyValuePair(Of String, Object))
+        Dim defaults As New Dictionary(Of String, Object)
         If e.IsA("user") Then
-            defaults.Add(New KeyValuePair(Of String, Object)("objectCategory", "CN=Person," & schema))
-            defaults.Add(New KeyValuePair(Of String, Object)("userAccountControl", "546"))
-            defaults.Add(New KeyValuePair(Of String, Object)("primaryGroupID", "513"))
-            defaults.Add(New KeyValuePair(Of String, Object)("pwdLastSet", "0"))
+            defaults("objectCategory") = "CN=Person," & schema
+            defaults("userAccountControl") = "546"
+            defaults("primaryGroupID") = "513"
+            defaults("pwdLastSet") = "0"
         ElseIf e.IsA("group") Then
-            defaults.Add(New KeyValuePair(Of String, Object)("objectCategory", "CN=Group," & schema))
-            defaults.Add(New KeyValuePair(Of String, Object)("groupType", "-2147483646"))
+            defaults("objectCategory") = "CN=Group," & schema
+            defaults("groupType") = "-2147483646"
         End If
-        If e.IsA("user") OrElse e.IsA("group") Then defaults.Add(New KeyValuePair(Of String, Object)("objectSid", NextSid()))
-        defaults.Add(New KeyValuePair(Of String, Object)("objectGUID", Guid.NewGuid().ToByteArray()))
-        defaults.Add(New KeyValuePair(Of String, Object)("whenCreated", ToRaw("whenCreated", DateTime.UtcNow)))
+        If e.IsA("user") OrElse e.IsA("group") Then defaults("objectSid") = NextSid()
+        defaults("objectGUID") = Guid.NewGuid().ToByteArray()
         For Each d As KeyValuePair(Of String, Object) In defaults
             If Not e.Attrs.ContainsKey(d.Key) Then e.Attrs(d.Key) = New List(Of Object) From {d.Value}
         Next
