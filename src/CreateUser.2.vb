@@ -641,7 +641,7 @@ Partial Module CreateUser
                     Err_Text = "Checking SamAccountName"
                     UserID = Check_Name.Check_Names(UserID, True, SL)
 
-                    If UserID = "INVALID_CHAR" Then
+                    If UserID = "INVAILD_CHAR" Then
                         frmMain.Instance.lbStatus.Text = "Invalid Char in name."
                         Global_Variables.frmCreateUser.ProgressBar1.Value = 0
                         Global_Variables.frmCreateUser.Progress.Text = Nothing

@@ -149,11 +149,11 @@ Module SetNTFS
 
             Try
                 Select Case fNewSetRev
-                    Case Definitions.fNSR.AddName
+                    Case Definitions.fNSR.f_SET_FULL
                         fsr = FileSystemRights.FullControl
-                    Case Definitions.fNSR.Change
+                    Case Definitions.fNSR.f_SET_CHANGE
                         fsr = FileSystemRights.Modify
-                    Case Definitions.fNSR.Read
+                    Case Definitions.fNSR.f_SET_READ
                         fsr = FileSystemRights.ReadAndExecute
                 End Select
                 'Sets a value indicating whether the inherit the permissions of the parent directory.

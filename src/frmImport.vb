@@ -97,7 +97,7 @@ Public Class frmImport
                         Next
                     End While
                     userStream.Close()
-                    ' This is reached only after the whole file was read. Reset hides this button
+                    ' This is reached only after the whole file was read. Reset disables this button
                     ' again.
                     frmCreateUser.btnImport.Enabled = True
                 End If
@@ -446,7 +446,7 @@ Public Class frmImport
     ''' <remarks></remarks>
     Private Sub btnReset_Click(sender As System.Object, e As System.EventArgs) Handles btnReset.Click
         ' Headers and column mappings are kept; only rows and the file path are cleared.
-        frmCreateUser.btnImport.Visible = False
+        frmCreateUser.btnImport.Enabled = False
         DataGridView1.Rows.Clear()
         strImportfile.Clear()
     End Sub
