@@ -246,7 +246,7 @@ Module Global_Variables
     Public Import_AD_Property As Boolean = False
     Public AD_Property As String = ""
     Public PDC As String = ""
-    Public StrConnect_Server As String = ""
+    Public StrConnect_Server As String = "Any DC" ' nothing sets it: "Any DC" binds to the domain, as CreateUser reads it
     Public Search As String = ""
     Public USERERROR As Int32 = 0
     Public USERWARNING As Int32 = 0

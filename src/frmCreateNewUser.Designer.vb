@@ -422,6 +422,7 @@ Partial Class frmCreateNewUser
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.AutoScroll = True
         Me.ClientSize = New System.Drawing.Size(284, 531)
         Me.ControlBox = False
         Me.Controls.Add(Me.lblFirst)
