@@ -19,7 +19,7 @@ Public Class frmLicenseKey
             End If
             Write_XML_Value(strXMLFile, "Settings/Setup", "License", KEY_UAM)
             Write_XML_Value(strXMLFile, "Settings/Setup", "LicenseName", Temp_String)
-            KEY_UAM = Left(KEY_UAM, KEY_UAM.Length - 4)
+            KEY_UAM = Strings.Left(KEY_UAM, KEY_UAM.Length - 4)
             ' Val reads only the leading number, so "12x" gives 12 and empty or non-numeric text
             ' gives 0.
             Number_of_Copies_Licensed = Val(Number_of_Copies.Text)
@@ -78,7 +78,7 @@ Public Class frmLicenseKey
             Dim a As Int16 = InStr(1, lic_key, "-", CompareMethod.Text)
             If a <> 0 Then
                 Number_of_Copies.Text = Mid(lic_key, a + 1, lic_key.Length - a)
-                lic_key = Left(lic_key, a - 1)
+                lic_key = Strings.Left(lic_key, a - 1)
             End If
             UsersName.Text = Name_key
             KEY.Text = lic_key

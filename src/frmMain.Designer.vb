@@ -36,7 +36,7 @@ Partial Class frmMain
         Me.BarRight = New DevComponents.DotNetBar.Bar
         Me.BarBottom = New DevComponents.DotNetBar.Bar
         Me.BarFill = New DevComponents.DotNetBar.Bar
-        Me.DockContainerTemplateProp = New DevComponents.DotNetBar.DockContainerItem("DockContainerTemplateProp", "Template Properties")
+        Me.DockContainerTemplateProp = New DevComponents.DotNetBar.DockContainerItem
         Me.MenuStrip1.SuspendLayout()
         Me.StatusStrip1.SuspendLayout()
         Me.SuspendLayout()
@@ -72,6 +72,8 @@ Partial Class frmMain
         Me.BarBottom.Dock = System.Windows.Forms.DockStyle.Bottom
         Me.BarBottom.Height = 180
         Me.BarFill.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.DockContainerTemplateProp.Name = "DockContainerTemplateProp"
+        Me.DockContainerTemplateProp.Text = "Template Properties"
         Me.BarRight.Items.Add(Me.DockContainerTemplateProp)
         Me.DotNetBarManager1.Bars.Add(Me.BarLeft)
         Me.DotNetBarManager1.Bars.Add(Me.BarRight)

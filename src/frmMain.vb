@@ -41,7 +41,7 @@ Partial Public Class frmMain
         Dim Copies As String = ""
         If a <> 0 Then
             Copies = Mid(lic_key, a + 1)
-            lic_key = Left(lic_key, a - 1)
+            lic_key = Strings.Left(lic_key, a - 1)
         End If
         Licensed = Check_License(Name_key, lic_key, Copies).ToUpper <> "INVALID KEY"
         If Licensed Then
@@ -103,7 +103,9 @@ Partial Public Class frmMain
     ''' Shows a pane form borderless inside a new tab of the bar.
     ''' </summary>
     Private Sub DockPane(ByVal HDBar As Bar, ByVal Pane As Form, ByVal Title As String)
-        Dim Item As New DockContainerItem(Pane.Name, Title)
+        Dim Item As New DockContainerItem
+        Item.Name = Pane.Name
+        Item.Text = Title
         Item.Control = Pane
         HDBar.Items.Add(Item)
         Pane.Show()

@@ -53,7 +53,7 @@ Public Class frmTreeView_AD
                 If pos1 = 0 Then
                     DNName = DNName & tempStr
                 Else
-                    DNName = DNName & Left(tempStr, pos1 - 1) & ",DC="
+                    DNName = DNName & Strings.Left(tempStr, pos1 - 1) & ",DC="
                 End If
                 tempStr = Mid(tempStr, pos1 + 1, 100)
             Loop Until pos1 = 0
