@@ -214,7 +214,7 @@ Public Class frmMulti_User
     Private Sub frmMulti_User_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' This local shadows the Page field, so reading the version list does not disturb the
         ' wizard page counter.
-        Dim Page As Integer
+        Dim Page As Integer = 1
 
         Try
             ' Only TabPage1 remains at start. btnNext and btnPrev swap the other pages in and out.
