@@ -401,12 +401,12 @@ Public Class frmMulti_User
             Dim CheckColumn As New DataGridViewCheckBoxColumn
             CheckColumn.HeaderText = ""
             CheckColumn.Name = "chkSelect"
-            CheckColumn.Selected = False
             CheckColumn.Width = 20
             CheckColumn.AutoSizeMode = DataGridViewAutoSizeColumnMode.None
 
             'add check box column
             DataGridView1.Columns.Add(CheckColumn)
+            CheckColumn.Selected = False
 
             Dim ImageColumn As New DataGridViewImageColumn
             ImageColumn.Image = Me.ImageList1.Images(0)
