@@ -529,7 +529,7 @@ Public Class frmMulti_User
                         ' ToUpper lets the class name match whether the provider reports "user" or
                         ' "User".
                         If (memberDE.SchemaClassName.ToUpper() = "USER") Then
-                            DataGridView1.Rows.Add(True, ImageList1.Images(0), memberDE.Name.TrimStart("CN=".ToCharArray), DG_UserName, memberDE.Path)
+                            DataGridView1.Rows.Add(True, ImageList1.Images(0), memberDE.Name.Substring(3), DG_UserName, memberDE.Path)
                             TotalUsers += 1
                         End If
 
