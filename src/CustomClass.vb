@@ -133,6 +133,18 @@ Namespace CustomCls
             Prop = Item
         End Sub
 
+        ''' <summary>
+        ''' The row's label. Mono's PropertyGrid, sorting by category, takes a row labelled like a
+        ''' category for that category and drops it ("Logon Hours", "Logon Script"), so such a
+        ''' label ends with a space; Name stays the item's name.
+        ''' </summary>
+        Public Overrides ReadOnly Property DisplayName As String
+            Get
+                If Prop.Name = Prop.Category Then Return Prop.Name & " "
+                Return Prop.Name
+            End Get
+        End Property
+
         Public Overrides ReadOnly Property Category As String
             Get
                 Return Prop.Category

@@ -7,12 +7,8 @@ Imports DevComponents.DotNetBar
 ''' </summary>
 Public Class frmServers
 
-    Private Sub frmServers_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        LoadServers()
-    End Sub
-
     ''' <summary>
-    ''' Fills the list from the Server table.
+    ''' Fills the list from the Server table; the start calls it once DBPATH is set.
     ''' </summary>
     Public Sub LoadServers()
         ServerList.Items.Clear()
