@@ -32,3 +32,66 @@ Public Class MainWindowTests
     End Sub
 
 End Class
+
+''' <summary>
+''' The Register box and the Log pane of the main window.
+''' </summary>
+Public Class RegisterAndLogTests
+    Implements IDisposable
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        CloseAll()
+    End Sub
+
+    <Fact>
+    Public Sub Register_AnyKeyIsRefusedAndStoredAsUnregistered()
+        Dim Main As frmMain = StartMain()
+        Dim Register As New frmLicenseKey
+        Register.Show()
+        Register.UsersName.Text = "Example Company"
+        Register.KEY.Text = "ABCD-EFGH-1234"
+        Register.Number_of_Copies.Text = "5"
+        Register.OK_Button.PerformClick()
+
+        Assert.False(Global_Variables.Licensed)
+        Assert.Equal("INVALID KEY", Register.LICENSEDATE.Text)
+        Assert.Equal("User Account Manager - Unregistered Version.", Main.Text)
+        Using Connection As New System.Data.OleDb.OleDbConnection(Global_Variables.strProvider & Global_Variables.DBPATH & "UAM.mdb")
+            Connection.Open()
+            Dim Reader = New System.Data.OleDb.OleDbCommand("SELECT License FROM System", Connection).ExecuteReader()
+            Assert.True(Reader.Read())
+            Assert.Equal("Unregistered Version", Reader.GetString(0))
+            Reader.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LogPane_AddsColouredEntries_ClearEmptiesIt()
+        StartMain()
+        Dim Log As frmLogs = Global_Variables.frmLog
+        Dim Before As Integer = Log.LogView.Items.Count
+        Assert.True(LOG_TAB(Global_Variables.YELLOW, "A warning"))
+        Assert.Equal(Before + 1, Log.LogView.Items.Count)
+        Dim Entry = Log.LogView.Items(Log.LogView.Items.Count - 1)
+        Assert.EndsWith(": A warning", Entry.Text)
+        Assert.Equal("YELLOW", Entry.ImageKey)
+
+        ClickItem(Log.btnClearlog)
+        Assert.Equal(0, Log.LogView.Items.Count)
+    End Sub
+
+    <Fact>
+    Public Sub DeleteLogFile_RemovesTheLogAfterYesAndKeepsItAfterNo()
+        StartMain()
+        Dim Log As frmLogs = Global_Variables.frmLog
+        Assert.True(WriteLog("An entry"))
+        Dim LogFile As String = Global_Variables.LOG_Path & Global_Variables.LOG_FILE
+        Assert.True(IO.File.Exists(LogFile))
+
+        WithDialog("Delete Log File", Sub(Box) Box.DialogResult = Windows.Forms.DialogResult.No, Sub() ClickItem(Log.btnDeleteLogFile))
+        Assert.True(IO.File.Exists(LogFile))
+        WithDialog("Delete Log File", Sub(Box) Box.DialogResult = Windows.Forms.DialogResult.Yes, Sub() ClickItem(Log.btnDeleteLogFile))
+        Assert.False(IO.File.Exists(LogFile))
+    End Sub
+
+End Class

@@ -70,4 +70,12 @@ Public Module TestEnvironment
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Clicks a DotNetBar ButtonItem as the user would: its Click handlers run.
+    ''' </summary>
+    Public Sub ClickItem(ByVal Item As DevComponents.DotNetBar.BaseItem)
+        Dim Handlers = CType(GetType(DevComponents.DotNetBar.BaseItem).GetField("ClickEvent", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Item), EventHandler)
+        Handlers.Invoke(Item, EventArgs.Empty)
+    End Sub
+
 End Module
