@@ -96,6 +96,7 @@ Partial Public Class frmMain
         BarBottom.SelectedDockContainerItem = BarBottom.Items(0)
 
         Load_Templates()
+        frmSites.LoadServers()
         frmCreateUser.LoadLists()
         lbStatus.Text = Ready
     End Sub
