@@ -9,7 +9,7 @@ if [ -n "$missing" ]; then
   apt-get update -qq && DEBIAN_FRONTEND=noninteractive apt-get install -y -qq --no-install-recommends $missing >/dev/null || exit 1
 fi
 dotnet build tests/UAM.Tests.vbproj -nologo -v q -clp:ErrorsOnly || exit 1
-export MONO_IOMAP=all USERDNSDOMAIN=uam.test USERDOMAIN=UAM
+export MONO_IOMAP=all USERDNSDOMAIN=uam.test USERDOMAIN=UAM TEMP="${TEMP:-/tmp}"
 runner="${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 out=$(mktemp)
 xvfb-run -a mono "$runner" tests/bin/Debug/net48/UAM.Tests.dll -noshadow -parallel none | tee "$out"
