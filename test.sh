@@ -12,7 +12,8 @@ dotnet build tests/UAM.Tests.vbproj -nologo -v q -clp:ErrorsOnly || exit 1
 export MONO_IOMAP=all USERDNSDOMAIN=uam.test USERDOMAIN=UAM TEMP="${TEMP:-/tmp}"
 runner="${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 out=$(mktemp)
-xvfb-run -a mono "$runner" tests/bin/Debug/net48/UAM.Tests.dll -noshadow -parallel none | tee "$out"
+# A home of its own, so that Mono's file dialogs start without another run's remembered folders.
+HOME=$(mktemp -d) xvfb-run -a mono "$runner" tests/bin/Debug/net48/UAM.Tests.dll -noshadow -parallel none | tee "$out"
 rc=${PIPESTATUS[0]}
 # The plain closing line: N passed, N failed, N skipped.
 sed -n 's/.*Total: \([0-9]*\), Errors: \([0-9]*\), Failed: \([0-9]*\), Skipped: \([0-9]*\).*/\1 \2 \3 \4/p' "$out" | tail -1 |

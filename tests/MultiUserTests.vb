@@ -84,7 +84,7 @@ Public Class MultiUserTests
     ''' <summary>Answers a file dialog with the file name.</summary>
     Private Shared Sub FileDialog(ByVal Name As String, ByVal Act As Action)
         WithDialog("", Sub(D)
-                           D.Controls.OfType(Of ComboBox).First(Function(C) C.Text = "").Text = Name
+                           D.Controls.OfType(Of ComboBox).First(Function(C) C.DropDownStyle = ComboBoxStyle.DropDown).Text = Name
                            D.Controls.OfType(Of Button).First(Function(B) B.Text = "Save" OrElse B.Text = "Open").PerformClick()
                        End Sub, Act)
     End Sub
