@@ -215,6 +215,7 @@ Public Class frmAccountTypes
             '
             If Global_Variables.Licensed = False Then
                 frmMain.Instance.lbStatus.Text = "No License - AccountTypes can not be deleted"
+                Exit Sub
             End If
             ' Nodes without a parent are categories, not account types, and are never deleted.
             If IsNothing(AdvTree1.SelectedNode.Parent) Then
