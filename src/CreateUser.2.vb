@@ -1889,12 +1889,12 @@ Partial Module CreateUser
         If Global_Variables.frmCreateUser.ADD_GROUPS.Checked = True Then
             Try
                 Dim Group_Result As String
-                ' A result holding "|" carries the primary group, and the four characters after
-                ' the first character are written to PrimaryGroupID. A result that also contains
+                ' A result holding "|" carries the primary group, and its first four characters
+                ' (the RID before the "|") are written to PrimaryGroupID. A result that also contains
                 ' "Yellow" is treated as a warning.
                 Group_Result = AddUsertoGroups(Server, usrPrincipal, SL)
                 If Not InStr(Group_Result, "|", CompareMethod.Text) = 0 Then
-                    deUser.Properties("PrimaryGroupID").Value = Group_Result.Substring(1, 4)
+                    deUser.Properties("PrimaryGroupID").Value = Group_Result.Substring(0, 4)
                     deUser.CommitChanges()
                     If Not InStr(Group_Result, "Yellow", CompareMethod.Text) = 0 Then
                         Group_Result = "Yellow"
