@@ -102,13 +102,15 @@ Partial Public Class frmMain
     End Sub
 
     ''' <summary>
-    ''' Shows a pane form borderless inside a new tab of the bar.
+    ''' Shows a pane form borderless inside a new tab of the bar; a pane taller or wider than
+    ''' its tab scrolls.
     ''' </summary>
     Private Sub DockPane(ByVal HDBar As Bar, ByVal Pane As Form, ByVal Title As String)
         Dim Item As New DockContainerItem
         Item.Name = Pane.Name
         Item.Text = Title
         Item.Control = Pane
+        Pane.AutoScroll = True
         HDBar.Items.Add(Item)
         Pane.Show()
     End Sub
