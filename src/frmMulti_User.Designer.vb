@@ -293,6 +293,7 @@ Partial Class frmMulti_User
         '
         Me.GroupBox1.Controls.Add(Me.gbDeleteAccounts)
         Me.GroupBox1.Controls.Add(Me.Resetpwdbox)
+        Me.GroupBox1.Controls.Add(Me.GroupBox3)
         Me.GroupBox1.Controls.Add(Me.Label4)
         Me.GroupBox1.Controls.Add(Me.AD_Change)
         Me.GroupBox1.Controls.Add(Me.DescriptionText)
@@ -396,7 +397,7 @@ Partial Class frmMulti_User
         '
         Me.GroupBox3.Controls.Add(Me.txtSelectedOU)
         Me.GroupBox3.Controls.Add(Me.btnSelectOU)
-        Me.GroupBox3.Location = New System.Drawing.Point(0, 0)
+        Me.GroupBox3.Location = New System.Drawing.Point(28, 32)
         Me.GroupBox3.Name = "GroupBox3"
         Me.GroupBox3.Size = New System.Drawing.Size(231, 124)
         Me.GroupBox3.TabIndex = 12
@@ -423,7 +424,6 @@ Partial Class frmMulti_User
         'Resetpwdbox
         '
         Me.Resetpwdbox.Controls.Add(Me.ForcePWDchange)
-        Me.Resetpwdbox.Controls.Add(Me.GroupBox3)
         Me.Resetpwdbox.Controls.Add(Me.RadioButton3)
         Me.Resetpwdbox.Controls.Add(Me.RadioButton2)
         Me.Resetpwdbox.Controls.Add(Me.RadioButton1)

@@ -184,7 +184,11 @@ Public Class MultiUserTests
     Public Sub MovesTheTickedAccountsAndReportsAMissingUnit()
         Open()
         Filter("*")
-        ToTask("Move OU's", Sub() F.txtSelectedOU.Text = "LDAP://uam.test/OU=Leavers,DC=uam,DC=test")
+        ToTask("Move OU's", Sub()
+                                ' The unit box shows on the task's page before it is typed into.
+                                Assert.True(F.txtSelectedOU.Visible)
+                                F.txtSelectedOU.Text = "LDAP://uam.test/OU=Leavers,DC=uam,DC=test"
+                            End Sub)
         Start("Ann Lee")
         Assert.Equal("User Moved to LDAP://uam.test/OU=Leavers,DC=uam,DC=test", F.DataGridView1.Rows(1).Cells(3).Value)
         Assert.Equal("alee", Attr("CN=Ann Lee,OU=Leavers,DC=uam,DC=test", "sAMAccountName"))
