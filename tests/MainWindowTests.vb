@@ -31,6 +31,47 @@ Public Class MainWindowTests
         Assert.True(Global_Variables.DBPATH.EndsWith(IO.Path.DirectorySeparatorChar))
     End Sub
 
+    <Fact>
+    Public Sub EveryDockedPanesControls_CanBeScrolledIntoView()
+        Dim Main As frmMain = StartMain()
+        For Each HDBar As DevComponents.DotNetBar.Bar In Main.DotNetBarManager1.Bars
+            For Each Item As DevComponents.DotNetBar.DockContainerItem In HDBar.Items
+                HDBar.SelectedDockContainerItem = Item
+                Application.DoEvents()
+                Dim Pane As ScrollableControl = CType(Item.Control, ScrollableControl)
+                Dim Pending As New Stack(Of Control)(Pane.Controls.Cast(Of Control))
+                While Pending.Count > 0
+                    Dim Child As Control = Pending.Pop()
+                    If Not Child.Visible Then Continue While
+                    For Each Inner As Control In Child.Controls
+                        Pending.Push(Inner)
+                    Next
+                    ' Scrolls the pane so that the control's corner comes to its top left, as far as it goes.
+                    Dim Corner As Drawing.Point = Pane.PointToClient(Child.PointToScreen(Drawing.Point.Empty))
+                    Pane.AutoScrollPosition = New Drawing.Point(Corner.X - Pane.AutoScrollPosition.X, Corner.Y - Pane.AutoScrollPosition.Y)
+                    Dim At As Drawing.Rectangle = Pane.RectangleToClient(Child.RectangleToScreen(Child.ClientRectangle))
+                    Assert.True(Pane.ClientRectangle.IntersectsWith(At), Item.Text & ": " & Child.Name & " can't be reached")
+                End While
+            Next
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub PlaceholderFaces_AreOpaqueSquares()
+        StartMain()
+        ' The Templates pane's Add, Delete and View, and the Log pane's Clear, Delete Log File and View Log.
+        Dim Faces As List(Of Drawing.Image) = Global_Variables.frmTemplates.ToolStripContainer1.ContentPanel.Controls.OfType(Of DevComponents.DotNetBar.Bar)().Single().
+            Items.OfType(Of DevComponents.DotNetBar.ButtonItem)().Select(Function(i) i.Image).ToList()
+        Assert.Equal(3, Faces.Count)
+        Faces.AddRange({Global_Variables.frmLog.btnClearlog.Image, Global_Variables.frmLog.btnDeleteLogFile.Image, Global_Variables.frmLog.btnViewlog.Image})
+        Faces.AddRange(Global_Variables.frmLog.ImageList1.Images.Cast(Of Drawing.Image))
+        Faces.AddRange(Global_Variables.frmTreeView.ImageList1.Images.Cast(Of Drawing.Image))
+        For Each Face As Drawing.Bitmap In Faces
+            Assert.Equal(255, Face.GetPixel(0, 0).A)
+            Assert.Equal(255, Face.GetPixel(Face.Width \ 2, Face.Height \ 2).A)
+        Next
+    End Sub
+
 End Class
 
 ''' <summary>

@@ -170,6 +170,20 @@ Public Class TemplateTests
     End Sub
 
     <Fact>
+    Public Sub ToolbarAdd_AddsTheFirstTemplateToAnEmptyList_AndEveryView()
+        Open(Function() frmTemplates)
+        Assert.Equal(0, frmTemplates.TemplateList.Items.Count)
+        Dim Add As ButtonItem = frmTemplates.ToolStripContainer1.ContentPanel.Controls.OfType(Of Bar)().Single().Items.OfType(Of ButtonItem)().Single(Function(i) i.Tooltip = "Add Template")
+        ClickItem(Add)
+
+        Dim Key As String = frmTemplates.TemplateList.Items.Cast(Of ListViewItem)().Single().Name
+        Assert.Equal({"New Template"}, Sql("SELECT Name FROM Templates WHERE GUID=?", Key))
+        Assert.Equal(Key, frmCreateUser.NUTemplate.Items.Cast(Of ComboBoxItem)().Single().Value)
+        Assert.Equal(Key, frmCreateUser.CUTemplates.AdvTree.Nodes.Single().Tag)
+        Assert.Equal(Key, frmAccountType.AdvTree1.Nodes.Single().Tag)
+    End Sub
+
+    <Fact>
     Public Sub CopyPaste_CopiesTheRowItsGroupsAndVariablesIntoEveryView()
         Open(Function() frmTemplates)
         Dim Key As String = AddTemplate()
