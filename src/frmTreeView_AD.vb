@@ -87,13 +87,14 @@ Public Class frmTreeView_AD
     Public Function LOAD_DOMAIN_DATA_W2K() As Boolean
 
         If bUpdateTree = False Then Return False
+        Dim logFileIO As System.IO.StreamWriter = Nothing
 
         Try
             Me.TreeView1.Indent = 2
             ' Reset Treeview
             Me.TreeView1.Nodes.Clear()
             ' Open log file 
-            Dim logFileIO As New System.IO.StreamWriter(LOG_Path & LOG_FILE, True)
+            logFileIO = New System.IO.StreamWriter(LOG_Path & LOG_FILE, True)
             ' The W2K path always appends these three lines to the log, whatever the logging mode.
             ' The WinNT path writes only when logging is on.
             logFileIO.WriteLine(Today() & " " & TimeOfDay() & " AD Name: " & strDomain)
@@ -114,7 +115,8 @@ Public Class frmTreeView_AD
             logFileIO.Dispose()
             Return True
         Catch ex As Exception
-
+            ' The log file is closed on this path too, or the next load cannot open it.
+            If logFileIO IsNot Nothing Then logFileIO.Close()
             DotNetBar.MessageBoxEx.Show(ex.Message & " - " & ex.Source, "Error getting AD users")
             Return False
         End Try
@@ -169,7 +171,8 @@ Public Class frmTreeView_AD
             If Logging <> Logging_Mode.None Then logFileIO.Close()
 
         Catch ex As Exception
-
+            ' The log file is closed on this path too, or the next load cannot open it.
+            If logFileIO IsNot Nothing Then logFileIO.Close()
             DotNetBar.MessageBoxEx.Show(ex.Message & ex.Source, "Getting WinNT Users")
         End Try
 

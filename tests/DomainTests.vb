@@ -146,4 +146,23 @@ Public Class DomainTests
         Assert.Equal({"Administrator", "alee", "bmarsh", "cdiaz", "dnovak", "epark"}, Users.OrderBy(Function(u) u))
     End Sub
 
+    <Fact>
+    Public Sub DomainThatCannotLoad_ThenAGoodOne_ShowsItsUnits()
+        StartMain()
+        Dim Pane As frmTreeView_AD = frmTreeView
+        Dim Enter As MethodInfo = GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance)
+
+        Pane.ComboBoxEx1.Text = "nowhere.example"
+        WithDialog("Getting WinNT Users", Sub(Box) Box.DialogResult = DialogResult.OK,
+                   Sub() Enter.Invoke(Pane.ComboBoxEx1, {New KeyEventArgs(Keys.Enter)}))
+        Pane.ComboBoxEx1.Text = "uam.test"
+        ' Before the mend, the log file was still open here and this box said so.
+        WithDialog("Error getting AD users", Sub(Box) Box.DialogResult = DialogResult.OK,
+                   Sub() Enter.Invoke(Pane.ComboBoxEx1, {New KeyEventArgs(Keys.Enter)}))
+
+        Dim Units = Pane.TreeView1.Nodes("root").Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToList()
+        Assert.Contains("Staff", Units)
+        Assert.Contains("Leavers", Units)
+    End Sub
+
 End Class
