@@ -12,7 +12,8 @@ Public Module TestEnvironment
 
     ''' <summary>
     ''' Copies the files that the build put beside UAM.exe into a new folder and points the
-    ''' program (strXMLFile, and so DBPATH and LOG_Path) and the domain stand-in at the copies.
+    ''' program (strXMLFile, and so DBPATH and LOG_Path) and the domain stand-in at the copies,
+    ''' and the Exchange stand-in at a mailbox store of its own there.
     ''' </summary>
     Public Function Prepare() As String
         Dim Folder As String = Path.Combine(Path.GetTempPath(), "uam-test-" & Guid.NewGuid.ToString("N"))
@@ -22,6 +23,7 @@ Public Module TestEnvironment
             File.Copy(Path.Combine(Bin, Name), Path.Combine(Folder, Name))
         Next
         Environment.SetEnvironmentVariable("UAM_DOMAIN_STORE", Path.Combine(Folder, "domain.ldif"))
+        Environment.SetEnvironmentVariable("UAM_MAILBOX_STORE", Path.Combine(Folder, "mailboxes.txt"))
         Global_Variables.strXMLFile = Path.Combine(Folder, "Settings.xml")
         Return Folder
     End Function

@@ -4,7 +4,8 @@
 ' It keeps the sessions (New-PSSession, Get-PSSession, Import-PSSession, Remove-PSSession,
 ' Invoke-Command -Session), the snap-ins (Add-PSSnapin, Get-PSSnapin), the variables, -ErrorVariable
 ' (-EV) and the mailboxes (Enable-Mailbox, New-Mailbox, Get-Mailbox, Disable-Mailbox, Remove-Mailbox),
-' and records every command line it runs. Other commands are recorded and write nothing.
+' these in a file across starts, and records every command line it runs. Other commands are recorded
+' and write nothing.
 Imports System.Collections
 Imports System.Collections.Generic
 Imports System.Collections.ObjectModel
@@ -134,8 +135,10 @@ Namespace System.Management.Automation.Runspaces
     Friend Class Shell
         Private Shared ReadOnly lstLog As New List(Of String)
         Friend Shared ReadOnly Log As New ReadOnlyCollection(Of String)(lstLog)
-        ''' <summary>The organisation's mailboxes, one set for the whole process.</summary>
+        ''' <summary>The organisation's mailboxes, one set for the whole process, kept in the store file.</summary>
         Private Shared ReadOnly lstMailboxes As New List(Of Mailbox)
+        Private Shared strStorePath As String
+        Private Shared strStoreText As String
         Private Shared ReadOnly Switches As String() = {"Confirm", "Force", "WhatIf", "AllowClobber"}
 
         Friend ReadOnly Local As New Scope
@@ -475,12 +478,44 @@ Namespace System.Management.Automation.Runspaces
                         colErrors.Add(New ErrorRecord("The term '" & strCommand & "' is not recognized as the name of a cmdlet, function, script file, or operable program."))
                     Else
                         SyncLock lstMailboxes
+                            LoadMailboxes()
                             colOutput = RunMailbox(strCommand.ToLowerInvariant(), dicArgs, oFirst, colInput, colErrors)
+                            If Not String.Equals(strCommand, "get-mailbox", StringComparison.OrdinalIgnoreCase) Then SaveMailboxes()
                         End SyncLock
                     End If
             End Select
             Return colOutput
         End Function
+
+        ''' <summary>
+        ''' The file that keeps the mailboxes across starts, as an Exchange server keeps them:
+        ''' UAM_MAILBOX_STORE, else mailboxes.txt beside this assembly. A line a mailbox: its
+        ''' identity, alias and database, separated by tabs.
+        ''' </summary>
+        Private Shared Function StorePath() As String
+            Dim p As String = Environment.GetEnvironmentVariable("UAM_MAILBOX_STORE")
+            If String.IsNullOrEmpty(p) Then p = IO.Path.Combine(IO.Path.GetDirectoryName(New Uri(GetType(Shell).Assembly.CodeBase).LocalPath), "mailboxes.txt")
+            Return p
+        End Function
+
+        ''' <summary>Reads the mailboxes again whenever the file is another one or was changed by someone else.</summary>
+        Private Shared Sub LoadMailboxes()
+            Dim p As String = StorePath()
+            Dim text As String = If(IO.File.Exists(p), IO.File.ReadAllText(p), "")
+            If p = strStorePath AndAlso text = strStoreText Then Exit Sub
+            lstMailboxes.Clear()
+            For Each strLine As String In text.Split(ChrW(10))
+                Dim strFields As String() = strLine.Split(ChrW(9))
+                If strFields.Length = 3 Then lstMailboxes.Add(New Mailbox(strFields(0), strFields(1), If(strFields(2) = "", Nothing, strFields(2))))
+            Next
+            strStorePath = p
+            strStoreText = text
+        End Sub
+
+        Private Shared Sub SaveMailboxes()
+            strStoreText = String.Concat(lstMailboxes.Select(Function(m) m.Identity & vbTab & m.Alias & vbTab & m.Database & vbLf))
+            IO.File.WriteAllText(strStorePath, strStoreText)
+        End Sub
 
         ''' <summary>
         ''' The Exchange commands, over the organisation's mailboxes. The mailboxes are named by
