@@ -231,7 +231,8 @@ Public Class frmTreeView_AD
 
             DotNetBar.MessageBoxEx.Show(ex.Message, "Getting OU's")
         Finally
-            userSearchResultCollection.Dispose()
+            ' FindAll may have thrown before the collection was assigned.
+            If userSearchResultCollection IsNot Nothing Then userSearchResultCollection.Dispose()
             dirEntry.Dispose()
             ' Only the domain root is expanded automatically. Sub-units stay collapsed until they
             ' are opened.
@@ -308,7 +309,8 @@ Public Class frmTreeView_AD
 
             DotNetBar.MessageBoxEx.Show(ex.Message, "Getting Users")
         Finally
-            userSearchResultCollection.Dispose()
+            ' FindAll may have thrown before the collection was assigned.
+            If userSearchResultCollection IsNot Nothing Then userSearchResultCollection.Dispose()
             dirEntry.Dispose()
         End Try
 

@@ -165,4 +165,21 @@ Public Class DomainTests
         Assert.Contains("Leavers", Units)
     End Sub
 
+    <Fact>
+    Public Sub OpeningAUnit_WhileTheServerIsDown_ReportsTheUnitAndTheUserSearch()
+        StartMain()
+        Dim Staff As TreeNode = frmTreeView.TreeView1.Nodes("root").Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = "Staff")
+        Dim Store As String = Environment.GetEnvironmentVariable("UAM_DOMAIN_STORE")
+        File.Move(Store, Store & ".away")
+        Dim Told As New List(Of String)
+        Dim Answer As Action(Of Form) = Sub(Box)
+                                            Told.Add(Box.Text)
+                                            Box.DialogResult = DialogResult.OK
+                                        End Sub
+
+        ' Before the mend, the unit search's failure ended in a null reference and the user search never ran.
+        WithDialog("Getting OU's", Answer, Sub() WithDialog("Getting Users", Answer, Sub() Staff.Expand()))
+        Assert.Equal({"Getting OU's", "Getting Users"}, Told)
+    End Sub
+
 End Class
