@@ -49,7 +49,8 @@ Friend Module XMLStripper
                         lContent = ""
                     End If
                 Case "/" 'ending attribute maybe
-                    If Not lInMarkup Then lContent &= lStatement
+                    ' Inside a tag the slash stays in the tag text, so "<linebreak/>" is recognised.
+                    If lInMarkup Then lTemp &= lStatement Else lContent &= lStatement
                 Case "=" 'attribute = value start
                     If lInMarkup Then
                         'find attribute name
@@ -75,8 +76,8 @@ Friend Module XMLStripper
                             End If
                         End If
                         ' Jumps to the closing quote so the characters of the quoted value are not
-                        ' scanned as markup.
-                        i = lIndex
+                        ' scanned as markup. Without a closing quote the scan goes on after this one.
+                        If lIndex > 0 Then i = lIndex
                     Else
                         lContent &= lStatement
                     End If
@@ -108,6 +109,7 @@ Friend Module XMLStripper
         Dim i As Integer
         Dim lChar As String
         Dim lNotHex As Boolean
+        Dim lCode As Integer
 
         Do
             lPosStart = InStr(lPosStart + 1, p_Text, "&#")
@@ -127,6 +129,7 @@ Friend Module XMLStripper
                     'verify value is a hex or decimal value
                     lValue = Trim(lValue)
                     lLen = lValue.Length
+                    lNotHex = False
                     For i = 1 To lLen
                         lChar = LCase(Mid(lValue, i, 1))
                         Select Case lChar
@@ -143,11 +146,13 @@ Friend Module XMLStripper
                     Next i
 
                     If Not lNotHex Then
-                        ' Replaces every copy of this entity at once, e.g. "&#x41;" or "&#65;"
-                        ' becomes "A", since CInt("&H41") is 65.
+                        ' Replaces every copy of this entity, as written in the text, at once, e.g.
+                        ' "&#x41;" or "&#65;" becomes "A", since CInt("&H41") is 65. A character
+                        ' above U+FFFF becomes its surrogate pair.
+                        lCode = CInt(IIf(lHex, "&H", "") & lValue)
                         p_Text = Replace(p_Text, _
-                                         "&#" & IIf(lHex, "x", "") & lValue & ";", _
-                                         ChrW(CInt(IIf(lHex, "&H", "") & lValue)), _
+                                         Mid(p_Text, lPosStart, lPosEnd - lPosStart + 1), _
+                                         If(lCode > &HFFFF, Char.ConvertFromUtf32(lCode), ChrW(lCode)), _
                                          , -1)
 
                         ' Replacing shortens the text, so the search restarts from the start of

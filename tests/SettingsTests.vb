@@ -44,4 +44,35 @@ Public Class SettingsTests
         Assert.Equal("EX01", Site.ExchangeServer)
     End Sub
 
+    ''' <summary>
+    ''' The program's StripMarkup on a thread of its own, so that a scan that never ends fails the
+    ''' test instead of hanging the run.
+    ''' </summary>
+    Private Shared Function Strip(ByVal Markup As String) As String
+        Dim Result As String = Nothing
+        Dim Failure As Exception = Nothing
+        Dim Worker As New Threading.Thread(Sub()
+                                               Try
+                                                   Result = XMLStripper.StripMarkup(Markup)
+                                               Catch ex As Exception
+                                                   Failure = ex
+                                               End Try
+                                           End Sub) With {.IsBackground = True}
+        Worker.Start()
+        If Not Worker.Join(5000) Then
+            Worker.Abort()
+            Throw New TimeoutException("StripMarkup did not finish: " & Markup)
+        End If
+        If Failure IsNot Nothing Then Throw Failure
+        Return Result
+    End Function
+
+    <Fact>
+    Public Sub StripMarkup_KeepsLineBreaksAndEntities_AndEndsOnAnUnclosedQuote()
+        Assert.Equal("Hello " & vbCrLf & "world", Strip("<p>Hello<linebreak/>world</p>"))
+        Assert.Equal("Smile " & Char.ConvertFromUtf32(&H1F600) & Char.ConvertFromUtf32(&H1F600), Strip("<p>Smile &#128512;&#x1F600;</p>"))
+        Assert.Equal("ABC", Strip("<p>A&# 66 ;C</p>"))
+        Assert.Equal("Hello", Strip("<p class=""x>Hello</p>"))
+    End Sub
+
 End Class
