@@ -379,7 +379,7 @@ Module Definitions
         ''' Function pointer for dialog notifications; zero means none.
         ''' </summary>
         Dim Callback As IntPtr
-        Dim Param As Integer
+        Dim Param As IntPtr
         Dim ReturnFormat As Integer
         ''' <summary>
         ''' UserName and Password are read only when Flags asks for explicit credentials; otherwise

@@ -25,6 +25,7 @@ Module GetDomainNamesMod
             ' If rootDSE cannot be read, the network is treated as an NT domain and the WinNT:
             ' provider is enumerated instead.
             configName = rootDSE.Properties("configurationNamingContext").Value.ToString()
+            rootDSE.Dispose()
         Catch
             rootDSE.Dispose()
             'This is a nt domain
@@ -65,6 +66,9 @@ Module GetDomainNamesMod
                 i += 1
                 GetDomainNames = True
             Next
+            searchResultCollection2.Dispose()
+            directorySearcher1.Dispose()
+            directoryEntry1.Dispose()
 
         Catch ex As Exception
             If Logging = Logging_Mode.debugging Then

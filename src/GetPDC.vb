@@ -9,7 +9,7 @@ Module GetPDC
         'MName = Machine Name
         'DName = Domain Name
 
-        Dim DCName As Integer
+        Dim DCName As IntPtr
         Dim retDW As String
         Dim GrabPDCFromRegistry As String = ""
         Dim PDC As String
@@ -41,9 +41,8 @@ Module GetPDC
             RetVal = PtrToStr(byt(0), DCName)
             'Free the buffer that NetGetDCName allocated for the DCName pointer
             RetVal = NetApiBufferFree(DCName)
-            ' All 101 bytes are decoded, so the returned name is padded with trailing null
-            ' characters.
-            GrabPDCFromRegistry = System.Text.Encoding.Unicode.GetString(byt)
+            ' Only the characters before the copied name's terminating null are kept.
+            GrabPDCFromRegistry = System.Text.Encoding.Unicode.GetString(byt).Split(ChrW(0))(0)
             PDC = GrabPDCFromRegistry
             Return PDC
         Catch ex As Exception
@@ -55,14 +54,14 @@ Module GetPDC
     'This API calls the Netapi32.dll to get the DC name.
     'The names are passed in Unicode format with a null char
     'as the termination character.
-    Public Declare Function NetGetDCName Lib "netapi32.dll" (ByRef servername As Byte, ByRef DomainName As Byte, ByRef DCNPtr As Integer) As Integer
+    Public Declare Function NetGetDCName Lib "netapi32.dll" (ByRef servername As Byte, ByRef DomainName As Byte, ByRef DCNPtr As IntPtr) As Integer
 
 
     'This API is used to free-up the buffer memory allocated by the dll for the
     'Pointer PDCName after converting it to PDCString.
-    Public Declare Function NetApiBufferFree Lib "netapi32.dll" (ByVal Ptr As Integer) As Integer
+    Public Declare Function NetApiBufferFree Lib "netapi32.dll" (ByVal Ptr As IntPtr) As Integer
 
     'This is used to convert the pointer value to string value based on value of DCName
-    Public Declare Function PtrToStr Lib "kernel32" Alias "lstrcpyW" (ByRef retval As Byte, ByVal Ptr As Integer) As Integer
+    Public Declare Function PtrToStr Lib "kernel32" Alias "lstrcpyW" (ByRef retval As Byte, ByVal Ptr As IntPtr) As Integer
 
 End Module
