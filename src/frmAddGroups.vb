@@ -77,13 +77,14 @@ Public Class frmAddGroups
         strDeleteGroup = "DELETE * FROM Groups Where Template_GUID=?"
 
         Dim oConnection As New OleDbConnection(strProvider)
-        ' The delete and inserts run without a transaction. If an insert fails, the template keeps
-        ' only the rows written before it, and the dialog still closes with OK.
+        ' The delete and inserts run in one transaction. If one fails, closing the connection rolls
+        ' it back, so the template keeps its saved groups, and the dialog stays open.
         Try
             oConnection.Open()
+            Dim oTransaction As OleDbTransaction = oConnection.BeginTransaction()
 
             Using oConnection2 As New OleDbConnection(strProvider)
-                Dim objCommand As New OleDbCommand(strDeleteGroup, oConnection)
+                Dim objCommand As New OleDbCommand(strDeleteGroup, oConnection, oTransaction)
                 ' If() turns a Nothing tag into an empty string so the parameter always has a
                 ' value.
                 objCommand.Parameters.AddWithValue("@Template_GUID", If(strTempPrimaryGroup, ""))
@@ -101,7 +102,7 @@ Public Class frmAddGroups
                     ' Update DB
                     strDeleteGroup = "INSERT into Groups VALUES (?,?,?,?);"
 
-                    Dim objCommand2 As New OleDbCommand(strDeleteGroup, oConnection)
+                    Dim objCommand2 As New OleDbCommand(strDeleteGroup, oConnection, oTransaction)
                     objCommand2.Parameters.AddWithValue("@Template_GUID", If(strTempPrimaryGroup, ""))
                     objCommand2.Parameters.AddWithValue("@GUID", DataGridView1.Rows(i).Cells(3).Value.ToString)
                     objCommand2.Parameters.AddWithValue("@Primary_Group_Guid", GuidValue)
@@ -111,17 +112,17 @@ Public Class frmAddGroups
 
                 Next i
 
+                oTransaction.Commit()
                 oConnection.Close()
             End Using
 
         Catch ex As Exception
-            If Global_Variables.Logging = Logging_Mode.debugging Then
-                MessageBoxEx.Show(ex.Message(), "Error Writing to Group Table")
-            End If
-
+            oConnection.Close()
+            MessageBoxEx.Show(ex.Message(), "Error Writing to Group Table")
+            Exit Sub
         End Try
 
-        ' OK is returned even if saving failed. Errors are shown only in debugging mode.
+        ' OK is returned only once the groups are saved.
         DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Close()
 
@@ -263,7 +264,9 @@ Public Class frmAddGroups
 
 
                     End If
+                    childEntry.Dispose()
                 Next childEntry
+                directoryEntry.Dispose()
             Catch ex As Exception
                 Me.Cursor = Cursors.Default
                 If Global_Variables.Logging = Logging_Mode.debugging Then

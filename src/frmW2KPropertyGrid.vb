@@ -76,11 +76,10 @@ Partial Friend Class frmW2KPropertyGrid
                         End If
                     End If
                 End While
-                ' Read errors are swallowed, so the grid still binds to whatever rows were added
-                ' before the failure.
                 dr.Close()
-            Catch
-
+            Catch ex As Exception
+                ' The grid still binds to the rows added before the failure, so the user is told.
+                MessageBoxEx.Show(ex.Message & " - " & ex.Source, "Loading Active Directory Properties")
             End Try
         End Using
 
@@ -114,10 +113,11 @@ Partial Friend Class frmW2KPropertyGrid
                 conn = New OleDbConnection(strProvider)
                 conn.Open()
                 ' The table is rewritten in full: all rows are deleted, then every property is
-                ' inserted again. There is no transaction, so if an insert fails, the table keeps
-                ' only the rows written before it.
+                ' inserted again, in one transaction. If an insert fails, it is never committed, so
+                ' closing the connection rolls it back and the table keeps its rows.
+                Dim tr As OleDbTransaction = conn.BeginTransaction()
                 Dim strSQL As String = ("Delete From W2K")
-                Dim comm_ As OleDbCommand = New OleDbCommand(strSQL, conn)
+                Dim comm_ As OleDbCommand = New OleDbCommand(strSQL, conn, tr)
                 comm_.ExecuteNonQuery()
                 comm_.Dispose()
 
@@ -128,7 +128,7 @@ Partial Friend Class frmW2KPropertyGrid
                     ' order. That order must match the TYPE, Attribute and Value columns that
                     ' Form_Load reads back.
                     PropertyvalueString = "INSERT INTO W2K Values (?, ?, ?);"
-                    Dim com_ As OleDbCommand = New OleDbCommand(PropertyvalueString, conn)
+                    Dim com_ As OleDbCommand = New OleDbCommand(PropertyvalueString, conn, tr)
                     ' OLE DB parameters are positional; the "?" names are ignored, so the order of
                     ' these three calls is what matters. Appending "" turns Nothing into an empty
                     ' string.
@@ -138,10 +138,11 @@ Partial Friend Class frmW2KPropertyGrid
                     com_.ExecuteNonQuery()
                     com_.Dispose()
                 Next
+                tr.Commit()
+                UAM.frmMain.Instance.lbStatus.Text = "Changes Saved..."
             Catch ex As Exception
                 MessageBoxEx.Show(ex.Message & " - " & ex.Source, "Updating Active Directory Properties")
             End Try
-            UAM.frmMain.Instance.lbStatus.Text = "Changes Saved..."
             conn.Close()
 
         Catch
@@ -149,8 +150,8 @@ Partial Friend Class frmW2KPropertyGrid
     End Sub
 
     ''' <summary>
-    ''' Every single edit rewrites the whole W2K table, using the same delete-then-insert sequence
-    ''' as the Delete button.
+    ''' Every single edit rewrites the whole W2K table, using the same delete-then-insert
+    ''' transaction as the Delete button.
     ''' </summary>
     Private Sub AdvPropertyGrid1_PropertyValueChanged(ByVal sender As Object, ByVal e As PropertyChangedEventArgs) Handles AdvPropertyGrid1.PropertyValueChanged
         Dim conn As OleDbConnection
@@ -158,26 +159,27 @@ Partial Friend Class frmW2KPropertyGrid
             Dim strProvider As String = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & DBPATH & "UAM.mdb" & ";Persist Security Info=False"
             conn = New OleDbConnection(strProvider)
             conn.Open()
+            Dim tr As OleDbTransaction = conn.BeginTransaction()
             Dim strSQL As String = ("Delete From W2K")
-            Dim comm_ As OleDbCommand = New OleDbCommand(strSQL, conn)
+            Dim comm_ As OleDbCommand = New OleDbCommand(strSQL, conn, tr)
             comm_.ExecuteNonQuery()
             comm_.Dispose()
 
             For i As Short = 0 To UAM.Global_Variables.PGADProperties.ItemCount - 1
                 Dim PropertyvalueString As String
                 PropertyvalueString = "INSERT INTO W2K Values (?, ?, ?);"
-                Dim com_ As OleDbCommand = New OleDbCommand(PropertyvalueString, conn)
+                Dim com_ As OleDbCommand = New OleDbCommand(PropertyvalueString, conn, tr)
                 com_.Parameters.AddWithValue("?", UAM.Global_Variables.PGADProperties(i).TAG & "")
                 com_.Parameters.AddWithValue("?", UAM.Global_Variables.PGADProperties(i).Name & "")
                 com_.Parameters.AddWithValue("?", CStr(UAM.Global_Variables.PGADProperties(i).Value & ""))
                 com_.ExecuteNonQuery()
                 com_.Dispose()
             Next
-
+            tr.Commit()
+            UAM.frmMain.Instance.lbStatus.Text = "Changes Saved..."
         Catch ex As Exception
             MessageBoxEx.Show(ex.Message & " - " & ex.Source, "Updating Active Directory Properties")
         End Try
-        UAM.frmMain.Instance.lbStatus.Text = "Changes Saved..."
         conn.Close()
     End Sub
 

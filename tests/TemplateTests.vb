@@ -152,6 +152,21 @@ Public Class TemplateTests
     End Sub
 
     <Fact>
+    Public Sub NextStart_AnAttributeRowThatCannotBeRead_IsReported()
+        Open()
+        Sql("INSERT INTO W2K VALUES (NULL, 'info', 'Notes')")
+        CloseAll()
+        Global_Variables.PGADProperties = New CustomCls.CustomClass
+        UAM.My.MyProject.Forms.frmMain.Show()
+        Dim Told As Boolean = False
+        WithDialog("Loading Active Directory Properties", Sub(Box)
+                                                              Told = True
+                                                              Box.DialogResult = DialogResult.OK
+                                                          End Sub, Sub() Front(Function() frmW2K))
+        Assert.True(Told)
+    End Sub
+
+    <Fact>
     Public Sub AddTemplate_ReachesEveryView_AndTheListSwitchesView()
         Open(Function() frmTemplates)
         Dim Key As String = AddTemplate()
@@ -335,6 +350,31 @@ Public Class TemplateTests
     End Sub
 
     <Fact>
+    Public Sub GroupButton_ASaveTheDatabaseRefuses_KeepsTheSavedGroups_AndSaysSo()
+        Open(Function() frmTemplates)
+        Dim Key As String = AddTemplate()
+        Sql("INSERT INTO Groups VALUES (?,'DEA3796CF869314EB1F3B9238224B122','DEA3796CF869314EB1F3B9238224B122','Sales Team')", Key)
+        ' The database refuses every new group row, as a Jet file locked by another user does.
+        Sql("CREATE TRIGGER Locked BEFORE INSERT ON Groups BEGIN SELECT RAISE(ABORT, 'Could not update; currently locked.'); END")
+        frmTemplates.PropertiesToolStripMenuItem.PerformClick()
+
+        Dim Told As Boolean = False
+        WithDialog("Add Groups", Sub(Box)
+                                     Dim Groups As frmAddGroups = CType(Box, frmAddGroups)
+                                     Groups.DataGridView2.ClearSelection()
+                                     Groups.DataGridView2.Rows.Cast(Of DataGridViewRow)().Single(Function(r) CStr(r.Cells(0).Value) = "Engineers").Selected = True
+                                     Groups.btnAdd.PerformClick()
+                                     WithDialog("Error Writing to Group Table", Sub(Message)
+                                                                                    Told = True
+                                                                                    Message.DialogResult = DialogResult.OK
+                                                                                End Sub, Sub() Groups.OK_Button.PerformClick())
+                                     Groups.Cancel_Button.PerformClick()
+                                 End Sub, Sub() Press(frmTemplateProperty_Grid.TemplatePropertyGrid1, "Group"))
+        Assert.Equal({"Sales Team"}, Sql("SELECT Name FROM Groups WHERE Template_GUID=?", Key))
+        Assert.True(Told)
+    End Sub
+
+    <Fact>
     Public Sub LogonHoursButton_SavesTheHoursAndSetsLogonTime()
         Open(Function() frmTemplates)
         Dim Key As String = AddTemplate()
@@ -383,6 +423,11 @@ Public Class TemplateTests
         Assert.Equal({"String|department|Sales"}, Sql("SELECT TYPE || '|' || Attribute || '|' || Value FROM W2K"))
 
         Edit(Grid, "department", "Marketing")
+        Assert.Equal({"String|department|Marketing"}, Sql("SELECT TYPE || '|' || Attribute || '|' || Value FROM W2K"))
+
+        ' Jet's Text columns hold 255 characters; the test's copy of UAM.mdb gets the same limit.
+        Sql("CREATE TRIGGER Size BEFORE INSERT ON W2K WHEN length(NEW.Value) > 255 BEGIN SELECT RAISE(ABORT, 'The field is too small to accept the amount of data you attempted to add.'); END")
+        WithDialog("Updating Active Directory Properties", Sub(Box) Box.DialogResult = DialogResult.OK, Sub() Edit(Grid, "department", New String("x"c, 300)))
         Assert.Equal({"String|department|Marketing"}, Sql("SELECT TYPE || '|' || Attribute || '|' || Value FROM W2K"))
 
         Row(Grid, "department")

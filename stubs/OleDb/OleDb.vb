@@ -35,6 +35,11 @@ Namespace System.Data.OleDb
             Sqlite.Close()
         End Sub
 
+        ''' <summary>A transaction on this connection; closing the connection rolls back one still open.</summary>
+        Public Function BeginTransaction() As OleDbTransaction
+            Return New OleDbTransaction(Sqlite.BeginTransaction())
+        End Function
+
         Public Sub Dispose() Implements IDisposable.Dispose
             Sqlite.Dispose()
         End Sub
@@ -53,6 +58,11 @@ Namespace System.Data.OleDb
             ' Jet's "DELETE * FROM" is SQLite's "DELETE FROM".
             strSQL = Regex.Replace(cmdText, "^\s*DELETE\s+\*\s+FROM\b", "DELETE FROM", RegexOptions.IgnoreCase)
             conn = connection
+        End Sub
+
+        ''' <summary>SQLite runs every command of the connection in its open transaction.</summary>
+        Public Sub New(ByVal cmdText As String, ByVal connection As OleDbConnection, ByVal transaction As OleDbTransaction)
+            Me.New(cmdText, connection)
         End Sub
 
         Private Function Build() As SqliteCommand
@@ -74,6 +84,21 @@ Namespace System.Data.OleDb
         End Function
 
         Public Sub Dispose()
+        End Sub
+    End Class
+
+    ''' <summary>
+    ''' The connection's SQLite transaction; Commit keeps its changes.
+    ''' </summary>
+    Public Class OleDbTransaction
+        Private ReadOnly Sqlite As SqliteTransaction
+
+        Friend Sub New(ByVal transaction As SqliteTransaction)
+            Sqlite = transaction
+        End Sub
+
+        Public Sub Commit()
+            Sqlite.Commit()
         End Sub
     End Class
 
