@@ -77,21 +77,23 @@ Module DeleteAccountType
         End Try
     End Function
     ''' <summary>
-    ''' Runs one parameterised statement on its own connection and shows a message instead of
-    ''' rethrowing on failure.
+    ''' Runs one parameterised statement on its own connection. On failure it shows a message and
+    ''' rethrows, so the caller deletes nothing more and returns False.
     ''' </summary>
     Private Sub SQLQuery(ByVal SQL As String, ByVal GUID As String)
         Try
             Dim sConnectionString As String = strProvider & DBPATH & "UAM.mdb;User Id=admin;Password=;"
-            Dim SQLCon As New OleDb.OleDbConnection(sConnectionString)
-            SQLCon.Open()
-            Dim SQLComm As New OleDb.OleDbCommand(SQL, SQLCon)
-            SQLComm.Parameters.AddWithValue("@GUID", If(GUID, ""))
-            SQLComm.ExecuteNonQuery()
-            SQLComm.Dispose()
-            SQLCon.Close()
+            Using SQLCon As New OleDb.OleDbConnection(sConnectionString)
+                SQLCon.Open()
+                Dim SQLComm As New OleDb.OleDbCommand(SQL, SQLCon)
+                SQLComm.Parameters.AddWithValue("@GUID", If(GUID, ""))
+                SQLComm.ExecuteNonQuery()
+                SQLComm.Dispose()
+                SQLCon.Close()
+            End Using
         Catch ex As Exception
             MessageBoxEx.Show(ex.Message & " - " & ex.Source, "Error Running SQL cmd")
+            Throw
         End Try
     End Sub
 End Module

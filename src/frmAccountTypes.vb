@@ -37,15 +37,17 @@ Public Class frmAccountTypes
 
                 'Com Object
                 myConnection = New OleDbConnection(connString)
-                myConnection.Open()
-                myCommand = New OleDbCommand(queryString, myConnection)
-                myCommand.Parameters.AddWithValue("@GUID", typeGuid.ToString)
-                ' The selected node is the parent category. A null TagString is stored as an empty
-                ' string.
-                myCommand.Parameters.AddWithValue("@Parent", If(AdvTree1.SelectedNode.TagString, ""))
-                myCommand.ExecuteNonQuery()
-                myCommand.Dispose()
-                myConnection.Close()
+                Using myConnection
+                    myConnection.Open()
+                    myCommand = New OleDbCommand(queryString, myConnection)
+                    myCommand.Parameters.AddWithValue("@GUID", typeGuid.ToString)
+                    ' The selected node is the parent category. A null TagString is stored as an
+                    ' empty string.
+                    myCommand.Parameters.AddWithValue("@Parent", If(AdvTree1.SelectedNode.TagString, ""))
+                    myCommand.ExecuteNonQuery()
+                    myCommand.Dispose()
+                    myConnection.Close()
+                End Using
 
                 'Add to treeview
                 newNode = New Node
@@ -153,10 +155,9 @@ Public Class frmAccountTypes
             Next
 
         Catch ex As Exception
-            ' Outside debugging mode, errors here are swallowed and the user sees nothing.
-            If Global_Variables.Logging = Logging_Mode.debugging Then
-                MessageBoxEx.Show(ex.Message & " - " & ex.Source, "Error Editing AccountType Name")
-            End If
+            ' The tree keeps the old name.
+            e.Cancel = True
+            MessageBoxEx.Show(ex.Message & " - " & ex.Source, "Error Editing AccountType Name")
         End Try
     End Sub
 #End Region
@@ -240,6 +241,7 @@ Public Class frmAccountTypes
             myConnection.Close()
 
         Catch ex As Exception
+            If myConnection IsNot Nothing Then myConnection.Close()
             MessageBoxEx.Show(ex.Message & " - " & ex.Source)
         End Try
 
@@ -256,6 +258,7 @@ Public Class frmAccountTypes
             myCommand.Dispose()
             myConnection.Close()
         Catch ex As Exception
+            myConnection.Close()
             MessageBoxEx.Show(ex.Message & " - " & ex.Source)
         End Try
 
@@ -272,6 +275,7 @@ Public Class frmAccountTypes
             myCommand.Dispose()
             myConnection.Close()
         Catch ex As Exception
+            myConnection.Close()
             MessageBoxEx.Show(ex.Message & " - " & ex.Source)
         End Try
 
@@ -287,6 +291,7 @@ Public Class frmAccountTypes
                         If Global_Variables.frmCreateUser.CUTemplates.AdvTree.Nodes(x).Nodes(y).Tag = AdvTree1.SelectedNode.Tag Then
                             Global_Variables.frmCreateUser.CUTemplates.AdvTree.Nodes(x).Nodes(y).Remove()
                             AdvTree1.SelectedNode.Remove()
+                            frmMain.Instance.lbStatus.Text = "Account Type Deleted"
                             Exit Sub
                         End If
                     Next

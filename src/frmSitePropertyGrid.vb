@@ -88,9 +88,8 @@ Friend Class frmSitePropertyGrid
                 Exit Sub
             End If
         Catch ex As Exception
-            ' Failures surface only in debugging mode. Otherwise the status bar keeps its old
-            ' text.
-            If Logging = Logging_Mode.debugging Then MessageBoxEx.Show(ex.Message & " - " & ex.Source)
+            strConn.Close()
+            MessageBoxEx.Show(ex.Message & " - " & ex.Source)
         End Try
 
     End Sub

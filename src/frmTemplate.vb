@@ -151,7 +151,9 @@ Public Class frmTemplate
 
             dr.Close()
          Catch myException As Exception
-            Console.WriteLine(myException.Message)
+            ' Nothing is copied from a row that could not be read.
+            MessageBoxEx.Show(myException.Message & " - " & myException.Source)
+            Exit Sub
          End Try
       End Using
 
@@ -195,6 +197,8 @@ Public Class frmTemplate
          TemplateList.Items.Add(GUID, NEWNAME, "COG")
       Catch myException As Exception
          MessageBoxEx.Show(myException.Message & " - " & myException.Source)
+         ' Without the template row, no groups, variables or nodes are added for it.
+         Exit Sub
       End Try
 
       ' Add Records to groups table
@@ -354,7 +358,10 @@ Public Class frmTemplate
          cmd.Dispose()
          conn.Close()
       Catch ex As System.Exception
-         If Logging = Logging_Mode.debugging Then MessageBoxEx.Show(ex.Message & " - " & ex.Source, "Error Editing Template Name")
+         ' The views keep the old name.
+         e.CancelEdit = True
+         MessageBoxEx.Show(ex.Message & " - " & ex.Source, "Error Editing Template Name")
+         Exit Sub
       End Try
       ' Renames Template Name in the Create User UI template listview and combobox
       Try
@@ -446,12 +453,14 @@ Public Class frmTemplate
 
          If MessageBoxEx.Show("Sure to delete Template and all Account Types linkrd to this Template ?", "Delete Template - " & TemplateList.SelectedItems.Item(0).Text, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.No Then Exit Sub
 
-         ' Linked account types are deleted first, then the Templates row, its Groups and its
-         ' TemplateVariables. Each delete runs on its own connection inside its own Try, so a
-         ' failing step is reported and the later steps still run.
+         ' Linked account types are deleted first; if that fails, the template stays. Then the
+         ' Templates row, its Groups and its TemplateVariables. Each delete runs on its own
+         ' connection inside its own Try, so a failing step is reported and the later steps still
+         ' run.
          GUID = Trim(TemplateList.SelectedItems.Item(0).Name)
          ' Delete all account types
          Res = DeleteAccountTypes(GUID)
+         If Res = False Then Exit Sub
          ' Delete Template
          nstr = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & DBPATH & "UAM.mdb" & ";Persist Security Info=" & "False"
 

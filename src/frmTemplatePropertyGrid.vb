@@ -70,6 +70,7 @@ Friend Class frmTemplatePropertyGrid
             tDatabaseConnection.Dispose()
             frmMain.Instance.lbStatus.Text = "Template Variable Added."
         Catch ex As Exception
+            tDatabaseConnection.Close()
             MessageBoxEx.Show(ex.Message & " - " & ex.Source, "Adding Template Variable")
         End Try
     End Sub
@@ -92,18 +93,19 @@ Friend Class frmTemplatePropertyGrid
             If String.IsNullOrEmpty(Template_Attribute) Then Exit Sub
             PGTemplateProperties.Remove(Template_Attribute)
             Dim tConnection = strProvider & DBPATH & "UAM.mdb;Persist Security Info=False"
-            Dim tDatabaseConnection As New OleDb.OleDbConnection(tConnection)
-            tDatabaseConnection.Open()
-            ' Both the GUID and the name must match, so the same variable name under other
-            ' templates is kept.
-            Dim sql As String = "Delete From TemplateVariables Where GUID=? AND Template_Variables_Attribute=?"
-            Dim cmd As New OleDb.OleDbCommand(sql, tDatabaseConnection)
-            cmd.Parameters.AddWithValue("@GUID", Template_Value)
-            cmd.Parameters.AddWithValue("@Attribute", Template_Attribute)
-            cmd.ExecuteNonQuery()
-            cmd.Dispose()
-            tDatabaseConnection.Close()
-            tDatabaseConnection.Dispose()
+            Using tDatabaseConnection As New OleDb.OleDbConnection(tConnection)
+                tDatabaseConnection.Open()
+                ' Both the GUID and the name must match, so the same variable name under other
+                ' templates is kept.
+                Dim sql As String = "Delete From TemplateVariables Where GUID=? AND Template_Variables_Attribute=?"
+                Dim cmd As New OleDb.OleDbCommand(sql, tDatabaseConnection)
+                cmd.Parameters.AddWithValue("@GUID", Template_Value)
+                cmd.Parameters.AddWithValue("@Attribute", Template_Attribute)
+                cmd.ExecuteNonQuery()
+                cmd.Dispose()
+                tDatabaseConnection.Close()
+                tDatabaseConnection.Dispose()
+            End Using
             TemplatePropertyGrid1.RefreshProperties()
             frmMain.Instance.lbStatus.Text = "Template Changes Saved..."
         Catch ex As Exception
@@ -220,8 +222,10 @@ Friend Class frmTemplatePropertyGrid
                 End If
             End If
         Catch ex As Exception
-            ' Errors are shown only in debugging mode; otherwise a failed save passes silently.
-            If Logging = Logging_Mode.debugging Then MessageBoxEx.Show(ex.Message & " - " & ex.Source, "Error updating Template")
+            MessageBoxEx.Show(ex.Message & " - " & ex.Source, "Error updating Template")
+        Finally
+            ' The connection is also closed on the early exits and when no column is updated.
+            If tDatabaseConnection IsNot Nothing Then tDatabaseConnection.Close()
         End Try
     End Sub
 
