@@ -5,8 +5,8 @@ Module AD_Properties
     Private ADCount As Int16
     Private AnyErrors As Boolean
     ''' <summary>
-    ''' Returns False only when an exception escapes; the recorded outcome goes to the tab log. The
-    ''' wait cursor is restored on both paths.
+    ''' Returns False when the change fails; the outcome also goes to the tab log. The wait cursor
+    ''' is restored on both paths.
     ''' </summary>
     Public Function Change_AD(ByVal USR As String) As Boolean
         frmMultiUser.Cursor = System.Windows.Forms.Cursors.WaitCursor
@@ -54,7 +54,7 @@ Module AD_Properties
 
             ou.Dispose()
             frmMultiUser.Cursor = System.Windows.Forms.Cursors.Default
-            Return True
+            Return Not AnyErrors
 
         Catch ex As Exception
             If Global_Variables.Logging = Logging_Mode.debugging Then MessageBoxEx.Show(ex.Message() & " - " & ex.Source, "Error with Attributes")
@@ -62,7 +62,8 @@ Module AD_Properties
             Beep()
             ' ou is still Nothing if the constructor threw.
             If Not IsNothing(ou) Then ou.Dispose()
-            If Global_Variables.Logging <> Logging_Mode.None Then FileWriter.Close()
+            ' FileWriter is still Nothing if opening the log threw.
+            If Not IsNothing(FileWriter) Then FileWriter.Close()
             Return False
         End Try
 
@@ -116,7 +117,7 @@ Module AD_Properties
 
             ' Placeholders are filled first. A "#AD" entry then replaces Val entirely with the
             ' copied value.
-            Val = FRString(frmMultiUser.AD_Change.Text, "%UserName%", oUser.Name)
+            Val = FRString(frmMultiUser.AD_Change.Text, "%UserName%", oUser.Name.Substring(3))
 
             'Check if any other variables being used which can be replaced by AD variables
             Val = FRString(Val, "%SamAccountName%", oUser.Properties("SAMAccountName").Value)
@@ -176,6 +177,7 @@ Module AD_Properties
             End If
             Return True
         Catch ex As Exception
+            AnyErrors = True
             If Global_Variables.Logging <> Logging_Mode.None Then sw.WriteLine(Today & " " & TimeOfDay & " Error changing property:'" & frmMultiUser.AD_Properties.Text & "' to '" & Val & "' for " & oUser.Name.Substring(3))
             If Global_Variables.Logging = Logging_Mode.debugging Then MessageBoxEx.Show(ex.Message() & " - " & ex.Source, "Error Changing Attributes")
             Return False

@@ -214,6 +214,35 @@ Public Class MultiUserTests
         Assert.Equal("Moved alee", Attr(ANN, "description"))
         Assert.Equal("Moved cdiaz", Attr(CAROL, "description"))
         Assert.Equal("Left in December", Attr(BOB, "description"))
+
+        ' %UserName% is the account's name, without its CN= prefix.
+        F.btnPrev.PerformClick()
+        Choose("Change AD Attributes", Sub() F.AD_Change.Text = "For %UserName%")
+        Start("Bob Marsh")
+        Assert.Equal("For Bob Marsh", Attr(BOB, "description"))
+
+        ' A value that the attribute refuses, typed into the attribute box, is reported as an error.
+        F.btnPrev.PerformClick()
+        Choose("Change AD Attributes", Sub()
+                                           F.AD_Properties.Text = "userAccountControl"
+                                           F.AD_Change.Text = "none"
+                                       End Sub)
+        Start("Dan Novak")
+        Assert.StartsWith("Error trying to change Attribute", CStr(F.DataGridView1.Rows(4).Cells(3).Value))
+        Assert.Equal(512, CInt(Attr(DAN, "userAccountControl")))
+
+        ' A log file held open by another program: the row says so, and the next rows still run.
+        F.btnPrev.PerformClick()
+        Choose("Change AD Attributes", Sub()
+                                           F.AD_Properties.SelectedItem = "description"
+                                           F.AD_Change.Text = "Locked"
+                                       End Sub)
+        Using Held As New FileStream(Global_Variables.LOG_Path & Global_Variables.LOG_FILE, FileMode.OpenOrCreate, FileAccess.ReadWrite, FileShare.None)
+            Start("Ann Lee", "Eve Park")
+        End Using
+        Assert.Equal("Error trying to change Attribute: description", F.DataGridView1.Rows(1).Cells(3).Value)
+        Assert.Equal("Error trying to change Attribute: description", F.DataGridView1.Rows(5).Cells(3).Value)
+        Assert.Equal("Finished processsing 2 user accounts.", Status())
     End Sub
 
     <Fact>
