@@ -1033,7 +1033,8 @@ Public Class frmMulti_User
 
                 Case "Reset Passwords"
 
-                    Dim strPasswrd As String = XML.Read_XML_Value(Global_Variables.strXMLFile, "Settings/Setup", "Password", "NotFound")
+                    ' Without a Password setting the reset asks for the password ("Prompt").
+                    Dim strPasswrd As String = XML.Read_XML_Value(Global_Variables.strXMLFile, "Settings/Setup", "Password", "Prompt")
                     Dim passwordCol As Integer = 0
                     'loop through datagridview to check if row is selected
                     For Each row In DataGridView1.Rows

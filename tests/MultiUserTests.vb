@@ -275,6 +275,17 @@ Public Class MultiUserTests
         Assert.Equal(512, CInt(Attr(EVE, "userAccountControl")))
         Assert.Equal(0L, CLng(Attr(EVE, "pwdLastSet")))
         Assert.Equal(133830432000000000L, CLng(Attr(ANN, "pwdLastSet")))
+
+        ' With no Password in the settings, the reset asks for the password once and sets that.
+        XML.Delete_Tree(Global_Variables.strXMLFile, "Settings/Setup/Password")
+        F.btnPrev.PerformClick()
+        Choose("Reset Passwords", Sub() F.RadioButton1.Checked = True)
+        WithDialog("Enter Password", Sub(Box)
+                                         Box.Controls.OfType(Of TextBox).First().Text = "Typed-2nd!"
+                                         Box.AcceptButton.PerformClick()
+                                     End Sub, Sub() Start("Ann Lee", "Bob Marsh"))
+        Assert.Equal(Hashed("Typed-2nd!"), Attr(ANN, "unicodePwd"))
+        Assert.Equal(Hashed("Typed-2nd!"), Attr(BOB, "unicodePwd"))
     End Sub
 
     <Fact>
