@@ -76,8 +76,8 @@ Module Delete_User
         '=================================
         sSharename = Nothing
         pSharename = Nothing
-        HomeLocalDir = Nothing
-        PrfLocalDir = Nothing
+        HomeLocalDir = ""
+        PrfLocalDir = ""
         Dim ntuser As String = ""
         Dim Tmp_dir As String = ""
         Dim Dir_PrDir As String = ""
@@ -134,8 +134,8 @@ Module Delete_User
 
             If frmMultiUser.chkDeleteShares.Checked = True Or frmMultiUser.chkDeleteFolders.Checked = True Then
                 Try
-                    ' Share lookup runs only for UNC home paths. A local or empty path leaves
-                    ' sServer and sSharename unset.
+                    ' Share lookup runs only for UNC home paths. A local, empty or missing path
+                    ' leaves sServer and sSharename unset.
                     If HomeLocalDir.StartsWith("\") Then
                         ' Searching from position 3 skips the leading \\, so firstunc is the slash
                         ' after the server name. LastSlash is the slash after the share name, and
@@ -202,6 +202,8 @@ Module Delete_User
 
                     If Not PrfLocalDir.EndsWith("\") Then
                         Tmp_dir = PrfLocalDir & "\"
+                    Else
+                        Tmp_dir = PrfLocalDir
                     End If
 
                     ' The hidden, read-only and system attributes let Dir find ntuser.man even
@@ -212,7 +214,7 @@ Module Delete_User
                     Dir_PrDir = Dir(Tmpp_dir, FileAttribute.Normal)
                     ' A profile path ending in .MAN also marks a mandatory profile. Either sign
                     ' keeps the profile share and folder.
-                    If PrfLocalDir.Substring(PrfLocalDir.Length - 4).ToUpper = ".MAN" Or ntuser.Length <> 0 Then
+                    If Right(PrfLocalDir, 4).ToUpper = ".MAN" Or ntuser.Length <> 0 Then
                         Beep()
                         If Logging <> Logging_Mode.None Then
                             STRM.WriteLine(Today & " " & TimeOfDay & " Mandatory Profile Detected.")
@@ -242,7 +244,7 @@ Module Delete_User
 
                             If XML.Read_XML_Value(strXMLFile, "Settings/Preferences", "AdminShares", "Yes") <> "Yes" Then
                                 frmMultiUser.Refresh()
-                                STRM.WriteLine(Today & " " & TimeOfDay & " " & "Admin shares not in use")
+                                If Logging <> Logging_Mode.None Then STRM.WriteLine(Today & " " & TimeOfDay & " " & "Admin shares not in use")
                                 'Returns Vname ... full local path instead of just the leaf
                                 MandProfile = Find_Upper_Share(pServer, pSharename)
                                 ' No parent share covers the profile folder. The result is marked
@@ -483,10 +485,10 @@ Module Delete_User
                     Err_Text = "Deleting folders error "
                     Err_Log = " Deleting folders error "
 
-                    If LastSlash <> 0 Then
+                    If LastSlash <> 0 And tempprofile <> Nothing Then
                         ' Adds the part of the home path below the share to the share's folder.
                         ' For example, \\srv\D$\Users plus \jdoe (the tail of \\srv\home\jdoe)
-                        ' gives \\srv\D$\Users\jdoe.
+                        ' gives \\srv\D$\Users\jdoe. With no parent share found, nothing is deleted.
                         tempprofile = tempprofile & Mid(HomeLocalDir, LastSlash, HomeLocalDir.Length)
                     End If
 
@@ -703,7 +705,7 @@ Module Delete_User
             ' nearest parent first, stopping after five.
             For Upper = sharedir.Path.Length To 1 Step -1
                 If Mid(sharedir.Path, Upper, 1) = "\" Then
-                    vpath(Count) = sharedir.Path.Substring(1, Upper - 1)
+                    vpath(Count) = sharedir.Path.Substring(0, Upper - 1)
                     Count += 1
                     If Count = 5 Then Exit For
                 End If
@@ -716,19 +718,19 @@ Module Delete_User
                     vdir = UCase(vdirs.Path)
                     If vdir = UCase(vpath(0)) Then
                         va(0) = 1
-                        vva(0) = "\\" & Server & "\" & vdirs.Name & sharedir.Path.Substring(sharedir.Path.Length - vdirs.Path.Length)
+                        vva(0) = "\\" & Server & "\" & vdirs.Name & sharedir.Path.Substring(vdirs.Path.Length)
                     ElseIf vdir = UCase(vpath(1)) Then
                         va(1) = 1
-                        vva(1) = "\\" & Server & "\" & vdirs.Name & sharedir.Path.Substring(sharedir.Path.Length - vdirs.Path.Length)
+                        vva(1) = "\\" & Server & "\" & vdirs.Name & sharedir.Path.Substring(vdirs.Path.Length)
                     ElseIf vdir = UCase(vpath(2)) Then
                         va(2) = 1
-                        vva(2) = "\\" & Server & "\" & vdirs.Name & sharedir.Path.Substring(sharedir.Path.Length - vdirs.Path.Length)
+                        vva(2) = "\\" & Server & "\" & vdirs.Name & sharedir.Path.Substring(vdirs.Path.Length)
                     ElseIf vdir = UCase(vpath(3)) Then
                         va(3) = 1
-                        vva(3) = "\\" & Server & "\" & vdirs.Name & sharedir.Path.Substring(sharedir.Path.Length - vdirs.Path.Length)
+                        vva(3) = "\\" & Server & "\" & vdirs.Name & sharedir.Path.Substring(vdirs.Path.Length)
                     ElseIf vdir = UCase(vpath(4)) Then
                         va(4) = 1
-                        vva(4) = "\\" & Server & "\" & vdirs.Name & sharedir.Path.Substring(sharedir.Path.Length - vdirs.Path.Length)
+                        vva(4) = "\\" & Server & "\" & vdirs.Name & sharedir.Path.Substring(vdirs.Path.Length)
                     Else
                         Continue For
                     End If

@@ -32,8 +32,8 @@ Module PowerShell_Cmds
                         If objPS.Eval("Invoke-Command -ScriptBlock{$UAMError}") Then swPS.Write(objPS.RunScript("Invoke-Command -ScriptBlock{$UAMError}").ToString)
                         swPS.Close()
                         swPS.Dispose()
-                        Exit Function
                     End If
+                    Exit Function
                 End If
             End If
             If Logging = Logging_Mode.debugging Then sw.WriteLine(Today & " " & TimeOfDay & " Checking snapin " & strLoadSnapin)
@@ -71,7 +71,8 @@ Module PowerShell_Cmds
                 swPS.Dispose()
             End If
         Catch ex As Exception
-            If PSDEBUG Then
+            ' swPS is still Nothing if opening the PowerShell log threw.
+            If PSDEBUG And Not IsNothing(swPS) Then
                 swPS.Close()
                 swPS.Dispose()
             End If

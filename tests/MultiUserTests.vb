@@ -323,6 +323,47 @@ Public Class MultiUserTests
         Assert.Contains("Disable-Mailbox -Identity 'alee' -Confirm:$false -EV UAMError", Runspace.CommandLog)
         Assert.False(Global_Variables.objPS.Eval("Get-Mailbox -Identity alee"))
         Assert.True(Directory.Exists(Path.Combine(Folder, "ran")))
+
+        ' Delete Shares ticked for an account that has no home or profile folder: nothing to remove
+        ' there, and the account goes.
+        F.btnPrev.PerformClick()
+        Choose("Delete Users", Sub()
+                                    F.chkMail.Checked = False
+                                    F.chkRuncmd.Checked = False
+                                    F.chkDeleteShares.Checked = True
+                                End Sub)
+        Start("Bob Marsh")
+        Assert.Equal("User Deleted", F.DataGridView1.Rows(2).Cells(3).Value)
+        Assert.Throws(Of Runtime.InteropServices.COMException)(Function() Attr(BOB, "sAMAccountName"))
+
+        ' A profile path that ends in a backslash, whose folder holds ntuser.man: a mandatory profile.
+        Directory.CreateDirectory(Path.Combine(Folder, "prof"))
+        File.WriteAllText(Path.Combine(Folder, "prof", "ntuser.man"), "")
+        Using Entry As New DirectoryEntry("LDAP://uam.test/" & CAROL)
+            Entry.Properties("profilePath").Value = Folder & "\prof\"
+            Entry.CommitChanges()
+        End Using
+        Start("Carol Diaz")
+        Assert.Equal("User Deleted", F.DataGridView1.Rows(3).Cells(3).Value)
+        Assert.Contains("Mandatory Profile Detected.", File.ReadAllText(Global_Variables.LOG_Path & Global_Variables.LOG_FILE))
+    End Sub
+
+    <Fact>
+    Public Sub DeleteStopsTheMailboxStepWhenNoExchangeSessionOpens()
+        Open()
+        ' No PowerShell server is set, so the remote session cannot be made.
+        Sql("UPDATE PowerShell SET PowerShellServer=?", "")
+        Filter("*")
+        ToTask("Delete Users", Sub()
+                                    F.chkDelAccount.Checked = True
+                                    F.chkMail.Checked = True
+                                    F.coEmail.SelectedIndex = 0
+                                    F.chkNoPrompt.Checked = True
+                                End Sub)
+        Dim Sent As Integer = Runspace.CommandLog.Count
+        Start("Carol Diaz")
+        Assert.Equal("Error Deleteing User", F.DataGridView1.Rows(3).Cells(3).Value)
+        Assert.DoesNotContain(Runspace.CommandLog.Skip(Sent), Function(Line) Line.Contains("$PS_Session -ScriptBlock"))
     End Sub
 
 End Class
