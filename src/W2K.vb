@@ -21,6 +21,7 @@ Module W2K
         Dim Result As String = ""
         Dim Complete As Boolean
         Dim UserPrin As UserPrincipal
+        Dim pc As PrincipalContext = Nothing
         Complete = False
         Try
             ' The setting defaults to "Yes" when absent, so confirmation stays on unless it is set
@@ -49,7 +50,7 @@ Module W2K
 
             Dim tmp As String = User.Substring(InStr(User, "CN=", CompareMethod.Text) - 1) 'Converts to DN String for PCTXT Identitity-based
 
-            Dim pc As New PrincipalContext(ContextType.Domain, strDomain)
+            pc = New PrincipalContext(ContextType.Domain, strDomain)
 
             UserPrin = UserPrincipal.FindByIdentity(pc, IdentityType.DistinguishedName, tmp)
 
@@ -76,6 +77,7 @@ Module W2K
             pc.Dispose()
             Complete = True
         Catch ex As Exception
+            If Not IsNothing(pc) Then pc.Dispose()
             RET = LOG_TAB("RED", " Password Reset failed:")
             If Logging = Logging_Mode.debugging Then MessageBoxEx.Show(ex.Message & " - " & ex.Source, "Error resetting password")
             Complete = False
@@ -244,10 +246,11 @@ Module W2K
     ''' </returns>
     ''' <remarks></remarks>
     Public Function ExpireAccount(ByRef user As String) As Boolean
+        Dim pc As PrincipalContext = Nothing
         Try
             Dim tmp As String = user.Substring(InStr(user, "CN=", CompareMethod.Text) - 1) 'Converts to DN String for PCTXT Identitity-based
 
-            Dim pc As New PrincipalContext(ContextType.Domain, strDomain)
+            pc = New PrincipalContext(ContextType.Domain, strDomain)
             Dim u As UserPrincipal = UserPrincipal.FindByIdentity(pc, IdentityType.DistinguishedName, tmp)
 
             If Not IsNothing(u) Then
@@ -262,6 +265,7 @@ Module W2K
             Return True
 
         Catch ex As Exception
+            If Not IsNothing(pc) Then pc.Dispose()
             LOG_TAB("RED", " Error setting User to change pwd: " & user)
             If Logging = Logging_Mode.debugging Then MessageBoxEx.Show(ex.Message & " - " & ex.Source, "Error with Account settings")
             Return False
@@ -277,11 +281,12 @@ Module W2K
     ''' </returns>
     ''' <remarks></remarks>
     Public Function AccountNvrExpire(ByRef User As String) As Boolean
+        Dim pc As PrincipalContext = Nothing
 
         Try
             Dim tmp As String = User.Substring(InStr(User, "CN=", CompareMethod.Text) - 1)
 
-            Dim pc As New PrincipalContext(ContextType.Domain, strDomain)
+            pc = New PrincipalContext(ContextType.Domain, strDomain)
             Dim u As UserPrincipal = UserPrincipal.FindByIdentity(pc, IdentityType.DistinguishedName, tmp)
 
             If Not IsNothing(u) Then 'Checks if Principal is NULL, if not NULL, set property and save
@@ -295,6 +300,7 @@ Module W2K
             Return True 'True for success operation
 
         Catch ex As Exception
+            If Not IsNothing(pc) Then pc.Dispose()
             If Logging = Logging_Mode.debugging Then MessageBoxEx.Show(ex.Message & " - " & ex.Source, "Error with Account settings")
 
             Return False
@@ -313,13 +319,16 @@ Module W2K
     Public Function MoveUserOU(ByRef User As String, ByVal Dest As String) As Boolean
 
         'Dest is DN path similar to User
+        Dim sUser As DirectoryEntry = Nothing
+        Dim sDest As DirectoryEntry = Nothing
         Try
 
-            Dim sUser As New DirectoryEntry(User)
+            sUser = New DirectoryEntry(User)
+            sDest = New DirectoryEntry(Dest)
 
             ' Dest must be a full path in the same form as User; MoveTo keeps the user's relative
             ' name.
-            sUser.MoveTo(New DirectoryEntry(Dest))
+            sUser.MoveTo(sDest)
             LOG_TAB("GREEN", sUser.Name.Substring(3) & " Moved OU's")
             If Logging <> Logging_Mode.None Then WriteLog(sUser.Name.Substring(3) & " moved to OU:" & Dest)
 
@@ -336,6 +345,9 @@ Module W2K
             LOG_TAB("RED", "Error Moving " & User & " to " & Dest)
             If Logging <> Logging_Mode.None Then WriteLog("Error moving User " & User & " to OU:" & Dest)
             Return False
+        Finally
+            If Not IsNothing(sUser) Then sUser.Dispose()
+            If Not IsNothing(sDest) Then sDest.Dispose()
         End Try
     End Function
 

@@ -165,7 +165,8 @@ Public Class frmMulti_User
                 oSearcher.PropertiesToLoad.Add("ADSPATH")
 
                 Dim oResults As SearchResult
-                For Each oResults In oSearcher.FindAll()
+                Dim oResultsColl As SearchResultCollection = oSearcher.FindAll()
+                For Each oResults In oResultsColl
 
                     ' The item key is the ADsPath and the text drops the first three characters of
                     ' the entry name. For example, "CN=Smith" becomes "Smith".
@@ -175,6 +176,9 @@ Public Class frmMulti_User
 
                 Next
 
+                oResultsColl.Dispose()
+                oSearcher.Dispose()
+                oDocument.Dispose()
             Else
                 oDocument = New DirectoryEntry("WinNT://" & Global_Variables.strDomain)
 
@@ -733,14 +737,13 @@ Public Class frmMulti_User
 
                 End Using
 
+                lbStatus.Text = "File Saved..."
             Catch ex As Exception
                 Me.Cursor = Cursors.Default
                 DevComponents.DotNetBar.MessageBoxEx.Show(ex.Message)
                 lbStatus.Text = "Error Saving File"
             End Try
             Me.Cursor = Cursors.Default
-
-            lbStatus.Text = "File Saved..."
         End If
 
 
