@@ -116,8 +116,9 @@ Module AD_Properties
             If Global_Variables.Logging = Logging_Mode.debugging Then sw.WriteLine(Today & " " & TimeOfDay & " AD_property = " & frmMultiUser.AD_Change.Text)
 
             ' Placeholders are filled first. A "#AD" entry then replaces Val entirely with the
-            ' copied value.
-            Val = FRString(frmMultiUser.AD_Change.Text, "%UserName%", oUser.Name.Substring(3))
+            ' copied value. The box's text goes in parentheses, as a copy: FRString changes its
+            ' first argument, which would write this user's value back into the box.
+            Val = FRString((frmMultiUser.AD_Change.Text), "%UserName%", oUser.Name.Substring(3))
 
             'Check if any other variables being used which can be replaced by AD variables
             Val = FRString(Val, "%SamAccountName%", oUser.Properties("SAMAccountName").Value)

@@ -215,11 +215,12 @@ Public Class MultiUserTests
         Assert.Equal("Moved cdiaz", Attr(CAROL, "description"))
         Assert.Equal("Left in December", Attr(BOB, "description"))
 
-        ' %UserName% is the account's name, without its CN= prefix.
+        ' %UserName% is each account's own name, without its CN= prefix.
         F.btnPrev.PerformClick()
         Choose("Change AD Attributes", Sub() F.AD_Change.Text = "For %UserName%")
-        Start("Bob Marsh")
+        Start("Bob Marsh", "Dan Novak")
         Assert.Equal("For Bob Marsh", Attr(BOB, "description"))
+        Assert.Equal("For Dan Novak", Attr(DAN, "description"))
 
         ' A value that the attribute refuses, typed into the attribute box, is reported as an error.
         F.btnPrev.PerformClick()
