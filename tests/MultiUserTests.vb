@@ -214,6 +214,36 @@ Public Class MultiUserTests
         Assert.Equal("Moved alee", Attr(ANN, "description"))
         Assert.Equal("Moved cdiaz", Attr(CAROL, "description"))
         Assert.Equal("Left in December", Attr(BOB, "description"))
+
+        ' %UserName% is each account's own name, without its CN= prefix.
+        F.btnPrev.PerformClick()
+        Choose("Change AD Attributes", Sub() F.AD_Change.Text = "For %UserName%")
+        Start("Bob Marsh", "Dan Novak")
+        Assert.Equal("For Bob Marsh", Attr(BOB, "description"))
+        Assert.Equal("For Dan Novak", Attr(DAN, "description"))
+
+        ' A value that the attribute refuses, typed into the attribute box, is reported as an error.
+        F.btnPrev.PerformClick()
+        Choose("Change AD Attributes", Sub()
+                                           F.AD_Properties.Text = "userAccountControl"
+                                           F.AD_Change.Text = "none"
+                                       End Sub)
+        Start("Dan Novak")
+        Assert.StartsWith("Error trying to change Attribute", CStr(F.DataGridView1.Rows(4).Cells(3).Value))
+        Assert.Equal(512, CInt(Attr(DAN, "userAccountControl")))
+
+        ' A log file held open by another program: the row says so, and the next rows still run.
+        F.btnPrev.PerformClick()
+        Choose("Change AD Attributes", Sub()
+                                           F.AD_Properties.SelectedItem = "description"
+                                           F.AD_Change.Text = "Locked"
+                                       End Sub)
+        Using Held As New FileStream(Global_Variables.LOG_Path & Global_Variables.LOG_FILE, FileMode.OpenOrCreate, FileAccess.ReadWrite, FileShare.None)
+            Start("Ann Lee", "Eve Park")
+        End Using
+        Assert.Equal("Error trying to change Attribute: description", F.DataGridView1.Rows(1).Cells(3).Value)
+        Assert.Equal("Error trying to change Attribute: description", F.DataGridView1.Rows(5).Cells(3).Value)
+        Assert.Equal("Finished processsing 2 user accounts.", Status())
     End Sub
 
     <Fact>
@@ -246,6 +276,17 @@ Public Class MultiUserTests
         Assert.Equal(512, CInt(Attr(EVE, "userAccountControl")))
         Assert.Equal(0L, CLng(Attr(EVE, "pwdLastSet")))
         Assert.Equal(133830432000000000L, CLng(Attr(ANN, "pwdLastSet")))
+
+        ' With no Password in the settings, the reset asks for the password once and sets that.
+        XML.Delete_Tree(Global_Variables.strXMLFile, "Settings/Setup/Password")
+        F.btnPrev.PerformClick()
+        Choose("Reset Passwords", Sub() F.RadioButton1.Checked = True)
+        WithDialog("Enter Password", Sub(Box)
+                                         Box.Controls.OfType(Of TextBox).First().Text = "Typed-2nd!"
+                                         Box.AcceptButton.PerformClick()
+                                     End Sub, Sub() Start("Ann Lee", "Bob Marsh"))
+        Assert.Equal(Hashed("Typed-2nd!"), Attr(ANN, "unicodePwd"))
+        Assert.Equal(Hashed("Typed-2nd!"), Attr(BOB, "unicodePwd"))
     End Sub
 
     <Fact>
@@ -283,6 +324,47 @@ Public Class MultiUserTests
         Assert.Contains("Disable-Mailbox -Identity 'alee' -Confirm:$false -EV UAMError", Runspace.CommandLog)
         Assert.False(Global_Variables.objPS.Eval("Get-Mailbox -Identity alee"))
         Assert.True(Directory.Exists(Path.Combine(Folder, "ran")))
+
+        ' Delete Shares ticked for an account that has no home or profile folder: nothing to remove
+        ' there, and the account goes.
+        F.btnPrev.PerformClick()
+        Choose("Delete Users", Sub()
+                                    F.chkMail.Checked = False
+                                    F.chkRuncmd.Checked = False
+                                    F.chkDeleteShares.Checked = True
+                                End Sub)
+        Start("Bob Marsh")
+        Assert.Equal("User Deleted", F.DataGridView1.Rows(2).Cells(3).Value)
+        Assert.Throws(Of Runtime.InteropServices.COMException)(Function() Attr(BOB, "sAMAccountName"))
+
+        ' A profile path that ends in a backslash, whose folder holds ntuser.man: a mandatory profile.
+        Directory.CreateDirectory(Path.Combine(Folder, "prof"))
+        File.WriteAllText(Path.Combine(Folder, "prof", "ntuser.man"), "")
+        Using Entry As New DirectoryEntry("LDAP://uam.test/" & CAROL)
+            Entry.Properties("profilePath").Value = Folder & "\prof\"
+            Entry.CommitChanges()
+        End Using
+        Start("Carol Diaz")
+        Assert.Equal("User Deleted", F.DataGridView1.Rows(3).Cells(3).Value)
+        Assert.Contains("Mandatory Profile Detected.", File.ReadAllText(Global_Variables.LOG_Path & Global_Variables.LOG_FILE))
+    End Sub
+
+    <Fact>
+    Public Sub DeleteStopsTheMailboxStepWhenNoExchangeSessionOpens()
+        Open()
+        ' No PowerShell server is set, so the remote session cannot be made.
+        Sql("UPDATE PowerShell SET PowerShellServer=?", "")
+        Filter("*")
+        ToTask("Delete Users", Sub()
+                                    F.chkDelAccount.Checked = True
+                                    F.chkMail.Checked = True
+                                    F.coEmail.SelectedIndex = 0
+                                    F.chkNoPrompt.Checked = True
+                                End Sub)
+        Dim Sent As Integer = Runspace.CommandLog.Count
+        Start("Carol Diaz")
+        Assert.Equal("Error Deleteing User", F.DataGridView1.Rows(3).Cells(3).Value)
+        Assert.DoesNotContain(Runspace.CommandLog.Skip(Sent), Function(Line) Line.Contains("$PS_Session -ScriptBlock"))
     End Sub
 
 End Class
