@@ -1593,7 +1593,7 @@ Partial Module CreateUser
                     End If
 
 
-                    If XML.Read_XML_Value(strXMLFile, "Settings/Preferences", "CantChangePassword", "No") = "No" Then
+                    If XML.Read_XML_Value(strXMLFile, "Settings/Preferences", "CantChangePassword", "No") = "Yes" Then
                         ' read the account flags and turn on the 'CantChangePassword' bit (64)
                         UF = Global_Variables.USR.Get("UserFlags")
                         UF_SET = UF Or &H40 ' set the bit on
@@ -1658,7 +1658,7 @@ Partial Module CreateUser
         '===================
         ' IF 2000 mixed or native
         '===================
-        If Global_Variables.Domain_Mode = Domain_Type.DOMAIN_2K_MIXED Or (Global_Variables.Domain_Mode = Domain_Type.DOMAIN_2K_NATIVE And Global_Variables.frmCreateUser.Create_User_Account.Checked = True) Then
+        If (Global_Variables.Domain_Mode = Domain_Type.DOMAIN_2K_MIXED Or Global_Variables.Domain_Mode = Domain_Type.DOMAIN_2K_NATIVE) And Global_Variables.frmCreateUser.Create_User_Account.Checked = True Then
             Dim pos As Integer
             pos = 0
             Try
@@ -1889,12 +1889,12 @@ Partial Module CreateUser
         If Global_Variables.frmCreateUser.ADD_GROUPS.Checked = True Then
             Try
                 Dim Group_Result As String
-                ' A result holding "|" carries the primary group, and its first four characters
-                ' (the RID before the "|") are written to PrimaryGroupID. A result that also contains
-                ' "Yellow" is treated as a warning.
+                ' A result holding "|" carries the primary group, and the RID before the "|" is
+                ' written to PrimaryGroupID. A result that also contains "Yellow" is treated as a
+                ' warning.
                 Group_Result = AddUsertoGroups(Server, usrPrincipal, SL)
                 If Not InStr(Group_Result, "|", CompareMethod.Text) = 0 Then
-                    deUser.Properties("PrimaryGroupID").Value = Group_Result.Substring(0, 4)
+                    deUser.Properties("PrimaryGroupID").Value = Group_Result.Substring(0, Group_Result.IndexOf("|"))
                     deUser.CommitChanges()
                     If Not InStr(Group_Result, "Yellow", CompareMethod.Text) = 0 Then
                         Group_Result = "Yellow"
@@ -2218,6 +2218,8 @@ Partial Module CreateUser
                 If Create_Home_Share = True Then
                     Home_Share_Status = SharedFolder.ShareExistingFolder(Home_sharename, "Home Share", Home_directory, BuildSharePermission(Share_Domain, UserID), strNTSRV)
                 End If
+                ' A share that NetShareAdd refused (a non-zero status) takes the error branch below.
+                If Profile_Share_Status <> 0 Or Home_Share_Status <> 0 Then Share_Status = CType(3, SharedFolder.NET_API_STATUS)
                 ' A share that was not requested leaves its status at 0, the default, so it does
                 ' not block Completed.
                 If Profile_Share_Status = 0 And Home_Share_Status = 0 Then 'API STATUS OK 0 then write to log

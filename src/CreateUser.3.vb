@@ -200,9 +200,9 @@ Partial Module CreateUser
         Try
             Dim strValue As String = Nothing
             For Each vars As variables In VariableList
-                ' Find is upper-cased but Name is not, so only names stored in upper case can
-                ' match. The last match wins, and no match returns Nothing.
-                If Find.ToUpper = vars.Name Then strValue = vars.Value
+                ' Both sides are upper-cased, so a name matches in any case. The last match wins,
+                ' and no match returns Nothing.
+                If Find.ToUpper = vars.Name.ToUpper Then strValue = vars.Value
             Next
             Return (strValue)
         Catch ex As Exception
@@ -306,8 +306,9 @@ Partial Module CreateUser
                 Dim reader As OleDbDataReader = command.ExecuteReader()
 
                 While reader.Read()
-                    ' Each column is only read when it is not null, so a null Access or Name keeps
-                    ' the previous row's value.
+                    ' A null Access reads as empty. Name is only read when it is not null, so a
+                    ' null Name keeps the previous row's value.
+                    strAccess = ""
                     If Not reader.IsDBNull(reader.GetOrdinal("Access")) Then
                         strAccess = Trim(reader.GetString(reader.GetOrdinal("Access")))
                     End If
@@ -336,9 +337,9 @@ Partial Module CreateUser
                         Case "FULL CONTROL"
                             SharePer = SharedFolder.SharePermissions.FullControl
                         ' Any access text other than Read, Change or Full Control, including an
-                        ' empty one, grants FullControl on the share.
+                        ' empty one, grants the least access, Read.
                         Case Else
-                            SharePer = SharedFolder.SharePermissions.FullControl
+                            SharePer = SharedFolder.SharePermissions.Read
                     End Select
 
                     Shares.Add(New SharePermissionEntry(Global_Variables.strDomain, BinaryFieldValue, SharePer, True))

@@ -124,8 +124,12 @@ Module CreateUserAddGroups
             If Logging <> Logging_Mode.None Then
                 sw.WriteLine(Today & " " & TimeOfDay & " Copy User groups from user: " & frmTreeView.TreeView1.SelectedNode.Text)
             End If
+            ' The entry binds when its groups are first read, so that read sits in the handler;
+            ' when it fails, no group is copied.
+            Dim intGroups As Integer = 0
             Try
                 sourceEntry = New DirectoryEntry(frmTreeView.TreeView1.SelectedNode.Name)
+                intGroups = sourceEntry.Properties("memberOf").Count
             Catch ex As Exception
                 If Logging = Logging_Mode.debugging Then
                     MessageBoxEx.Show(ex.Message, "Error Adding Group")
@@ -139,7 +143,7 @@ Module CreateUserAddGroups
                 intError = 3
             End Try
 
-            For CopyCount As Integer = 0 To sourceEntry.Properties("memberOf").Count - 1
+            For CopyCount As Integer = 0 To intGroups - 1
                 Try
                     ' memberOf holds distinguished names, which FindByIdentity accepts as an
                     ' identity.
@@ -154,7 +158,7 @@ Module CreateUserAddGroups
                 Catch ex As Exception
                     intError = 3
                     If Logging <> Logging_Mode.None Then
-                        sw.WriteLine(Today & " " & TimeOfDay & " Error could not add group: " & gp.Name)
+                        sw.WriteLine(Today & " " & TimeOfDay & " Error could not add group: " & CStr(sourceEntry.Properties("memberof").Item(CopyCount)))
                     End If
                 End Try
             Next
@@ -220,9 +224,9 @@ Module CreateUserAddGroups
                     ' If the primary group is not found, this line throws and control falls to the
                     ' catch below, so the result carries no RID.
                     Dim strSID As String = gp.Sid.ToString
-                    ' Takes the last four characters of the SID string. For example, a SID ending
-                    ' in "-1105" gives "1105".
-                    Dim strRID As String = strSID.Substring(strSID.Length - 4, 4)
+                    ' Takes what follows the SID string's last "-". For example, a SID ending in
+                    ' "-1105" gives "1105", and one ending in "-512" gives "512".
+                    Dim strRID As String = strSID.Substring(strSID.LastIndexOf("-") + 1)
                     If Not IsNothing(gp) Then
                         gp.Dispose()
                     End If

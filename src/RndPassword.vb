@@ -52,7 +52,7 @@ Module RndPassword
                 If mycounter = PASSWORD_LENGTH Then
                     Dim myFunctTmp1 As Short
                     For myFunctTmp1 = 1 To PASSWORD_LENGTH
-                        If (Asc(Mid(GeneratePassword, myFunctTmp1, 1)) > 64 And Asc(Mid(GeneratePassword, myFunctTmp1, 1)) < 90) Then 'CAPS
+                        If (Asc(Mid(GeneratePassword, myFunctTmp1, 1)) > 64 And Asc(Mid(GeneratePassword, myFunctTmp1, 1)) < 91) Then 'CAPS
                             OUT_HAS_CAPS = 1
                         ElseIf (Asc(Mid(GeneratePassword, myFunctTmp1, 1)) > 96 And Asc(Mid(GeneratePassword, myFunctTmp1, 1)) < 123) Then 'SMALL
                             OUT_HAS_SMALL = 1
@@ -67,7 +67,7 @@ Module RndPassword
                     Else
                         OUT_COMPLEXITY_LEVEL = 4
                     End If
-                    If OUT_COMPLEXITY_LEVEL < 3 Then 'if OUT_COMPLEXITY_LEVEL < 3 then do it again!
+                    If OUT_COMPLEXITY_LEVEL < Math.Min(3, PASSWORD_LENGTH) Then 'if fewer than 3 kinds (or than a shorter length) then do it again!
                         GeneratePassword = ""
                         OUT_HAS_SPECIAL = 0
                         OUT_HAS_NUMBERS = 0

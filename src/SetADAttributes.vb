@@ -48,16 +48,15 @@ Module SetADAttributes
                             'Get value for property
                             strInput = InputBox("Enter Value for '" & NUseDataReader.GetString(NUseDataReader.GetOrdinal("Attribute")) & "'", "Enter value", "")
                             If strInput.Length <> 0 Then
-                                Select Case strPropertyType
-                                    Case "BOOLEAN"
-                                        DE.Properties(NUseDataReader.GetString(NUseDataReader.GetOrdinal("Attribute"))).Value = Convert.ToBoolean(strInput)
-                                    Case "INTEGER"
-                                        DE.Properties(NUseDataReader.GetString(NUseDataReader.GetOrdinal("Attribute"))).Value = Convert.ToInt32(strInput)
-                                    Case Else
-                                        DE.Properties(NUseDataReader.GetString(NUseDataReader.GetOrdinal("Attribute"))).Value = strInput
-                                End Select
-
                                 Try
+                                    Select Case strPropertyType
+                                        Case "BOOLEAN"
+                                            DE.Properties(NUseDataReader.GetString(NUseDataReader.GetOrdinal("Attribute"))).Value = Convert.ToBoolean(strInput)
+                                        Case "INTEGER"
+                                            DE.Properties(NUseDataReader.GetString(NUseDataReader.GetOrdinal("Attribute"))).Value = Convert.ToInt32(strInput)
+                                        Case Else
+                                            DE.Properties(NUseDataReader.GetString(NUseDataReader.GetOrdinal("Attribute"))).Value = strInput
+                                    End Select
                                     'DirectoryServices
                                     DE.CommitChanges()
                                 Catch ex As Exception
@@ -126,7 +125,7 @@ Module SetADAttributes
                                 UPN_Already_Exist_UNABLE_TO_COMMIT = UPN_SEARCH(strResults)
                                 If UPN_Already_Exist_UNABLE_TO_COMMIT = True Then
                                     SET_AD_Attributes = "Yellow"
-                                    If Logging <> Logging_Mode.None Then sw.WriteLine(Today & " " & TimeOfDay & " UPN aleardy Exists: ", SPC(0), strResults)
+                                    If Logging <> Logging_Mode.None Then sw.WriteLine(Today & " " & TimeOfDay & " UPN aleardy Exists: " & strResults)
                                     If Logging <> Logging_Mode.None Then sw.WriteLine(Today & " " & TimeOfDay & " UPN not set")
                                     strValue = strValue & ","
                                 Else
@@ -135,16 +134,15 @@ Module SetADAttributes
                             End If
                             'Set Ad Attributes
                             If UPN_Already_Exist_UNABLE_TO_COMMIT = False Then
-                                Select Case strPropertyType
-                                    Case "BOOLEAN"
-                                        DE.Properties(NUseDataReader.GetString(NUseDataReader.GetOrdinal("Attribute"))).Value = Convert.ToBoolean(strResults)
-                                    Case "INTEGER"
-                                        DE.Properties(NUseDataReader.GetString(NUseDataReader.GetOrdinal("Attribute"))).Value = Convert.ToInt32(strResults)
-                                    Case Else
-                                        DE.Properties(NUseDataReader.GetString(NUseDataReader.GetOrdinal("Attribute"))).Value = strResults
-                                End Select
-
                                 Try
+                                    Select Case strPropertyType
+                                        Case "BOOLEAN"
+                                            DE.Properties(NUseDataReader.GetString(NUseDataReader.GetOrdinal("Attribute"))).Value = Convert.ToBoolean(strResults)
+                                        Case "INTEGER"
+                                            DE.Properties(NUseDataReader.GetString(NUseDataReader.GetOrdinal("Attribute"))).Value = Convert.ToInt32(strResults)
+                                        Case Else
+                                            DE.Properties(NUseDataReader.GetString(NUseDataReader.GetOrdinal("Attribute"))).Value = strResults
+                                    End Select
                                     'DirectoryServices
                                     DE.CommitChanges()
                                 Catch ex As Exception
@@ -170,6 +168,8 @@ Module SetADAttributes
 
             Catch ex As Exception
                 If Logging = Logging_Mode.debugging Then MessageBoxEx.Show(ex.Message, "Error Adding AD Attributes")
+                If Logging <> Logging_Mode.None Then sw.WriteLine(Today & " " & TimeOfDay & " Error setting AD Properties: " & ex.Message)
+                SET_AD_Attributes = "Yellow"
             End Try
 
             'close everything

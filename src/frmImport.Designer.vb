@@ -425,7 +425,7 @@ Partial Class frmImport
         '
         Me.OpenFileDialog1.DefaultExt = "csv"
         Me.OpenFileDialog1.FileName = "OpenFileDialog1"
-        Me.OpenFileDialog1.Filter = "*.csv|"
+        Me.OpenFileDialog1.Filter = "CSV files (*.csv)|*.csv"
         Me.OpenFileDialog1.Title = "Open CSV File"
         '
         'frmImport

@@ -52,8 +52,9 @@ Public Class frmImport
         objFile.RestoreDirectory = True
         If objFile.ShowDialog() = DialogResult.OK Then
             strImportfile.Text = objFile.FileName
+            Dim userStream As StreamReader = Nothing
             Try
-                Dim userStream As StreamReader = New StreamReader(objFile.FileName, System.Text.Encoding.UTF8)
+                userStream = New StreamReader(objFile.FileName, System.Text.Encoding.UTF8)
                 If Not userStream Is Nothing Then
                     Dim strTemp As String
                     ' On an empty file ReadLine returns Nothing and Split throws, so the catch
@@ -106,6 +107,7 @@ Public Class frmImport
                 ' stay in the grid.
                 If Logging = Logging_Mode.debugging Then MessageBoxEx.Show(ex.Message, "Error importing file:")
             Finally
+                If Not userStream Is Nothing Then userStream.Close()
             End Try
         End If
     End Sub
@@ -374,12 +376,12 @@ Public Class frmImport
     Private Sub GroupToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles GroupToolStripMenuItem.Click
         Try
             If col = -1 Then Exit Sub
-            If DataGridView1.Columns(col).HeaderText = "" Then
+            If DataGridView1.Columns(col).HeaderText = "%GROUP%" Then
                 ImportGroupNum -= 1
             End If
             DataGridView1.Columns(col).HeaderText = "%GROUP%"
-            ' The count rises by one on each Group pick. Before that it is lowered only when the
-            ' header was empty.
+            ' The count rises by one on each Group pick. Before that it is lowered when the column
+            ' was already a group column, so picking Group again leaves the count as it was.
             ImportGroupNum += 1
         Catch ex As Exception
 
@@ -396,7 +398,7 @@ Public Class frmImport
     Private Sub IMPORTxToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles IMPORTxToolStripMenuItem.Click
         Try
             If Not col = -1 Then
-                If DataGridView1.Columns(col).HeaderText = "" Then
+                If DataGridView1.Columns(col).HeaderText = "%GROUP%" Then
                     ImportGroupNum -= 1
                 End If
                 ' Restores the default name for this index. For example, col 3 gives "%IMPORT3%",

@@ -16,6 +16,8 @@ Public Function UserName(ByVal Formatstring As String, ByRef Text1 As String, By
         ' padding again.
         Formatstring = Space(1) & Formatstring & Space(1)
         Do
+            Firstnameuppercase = 0
+            FirstNameLowerCase = 0
             ' Token syntax is an optional "#U" or "#L" for case, then either a digit before the
             ' token for that many leading letters or a digit after it for trailing letters.
             ' Matching is case-insensitive, and each pass replaces one occurrence until none
@@ -238,7 +240,9 @@ Public Function UserName(ByVal Formatstring As String, ByRef Text1 As String, By
                     value = items.HeaderText
                     ' Current_Import_Record picks the row whose cells feed the pattern.
                     cell = Global_Variables.frmImportUsers.DataGridView1.Rows(Current_Import_Record).Cells(cnt)
-                    itemvalue = cell.Value
+                    ' A cell the user emptied holds DBNull, which does not convert to a string; it
+                    ' is taken as a cell never filled.
+                    itemvalue = If(IsDBNull(cell.Value), Nothing, cell.Value)
                     Formatstring = FRString(Formatstring, value, itemvalue)
                     ' The cell and the header are reassigned from the variables handed to
                     ' FRString, so whatever it leaves in them is written back to the grid.

@@ -209,6 +209,87 @@ Public Class CreateUserTests
         Next
     End Sub
 
+    <Fact>
+    Public Sub Create_CopyingGroups_GoesOnPastAGroupOrUserThatIsNotFound_AndSetsTheWholePrimaryGroupRID()
+        Dim Guid As String = StartWithTemplate()
+        Dim Pane As frmCreateNewUser = Global_Variables.frmCreateUser
+        Sql("INSERT INTO Groups VALUES (?, 'G1', 'G1', 'Domain Admins')", Guid)
+        ' Ann Lee is also in a group of another domain of the forest, which this domain does not find.
+        File.AppendAllText(Environment.GetEnvironmentVariable("UAM_DOMAIN_STORE"),
+                           vbLf & "dn: CN=Partners,CN=Users,DC=partner,DC=test" & vbLf & "objectClass: group" & vbLf & "member: CN=Ann Lee," & SALES & vbLf)
+        Pick("New Template", "Main Site")
+        PickOU("Sales")
+        Pane.Copy_user.Checked = True
+        Dim Unit As TreeNode = Global_Variables.frmTreeView.TreeView1.SelectedNode
+        Unit.Expand()
+        ' Copied from Ann Lee; then from Bob Marsh, whom another administrator deletes after he was picked.
+        For Each [Case] As String() In {New String() {"Ann Lee", "John", "jsmith"}, New String() {"Bob Marsh", "Tom", "tsmith"}}
+            Global_Variables.frmTreeView.TreeView1.SelectedNode = Unit.Nodes.Cast(Of TreeNode).First(Function(n) n.Text = [Case](0))
+            If [Case](0) = "Bob Marsh" Then
+                Dim Bob As New DirectoryEntry("LDAP://CN=Bob Marsh," & SALES)
+                Bob.Parent.Children.Remove(Bob)
+            End If
+            Pane.strFirst.Text = [Case](1)
+            Pane.strLast.Text = "Smith"
+            Pane.btnCreate.PerformClick()
+
+            Dim User As String = "(sAMAccountName=" & [Case](2) & ")"
+            Assert.Equal("512", Attr(User, "primaryGroupID"))
+            Assert.Equal("Completed", Pane.ADDGROUPS.Text)
+            Assert.EndsWith("Errors Creating User " & [Case](2), LastLogEntry())
+        Next
+        Assert.Equal("CN=Domain Admins,CN=Users,DC=uam,DC=test|CN=Sales Team,OU=Groups,DC=uam,DC=test", Attr("(sAMAccountName=jsmith)", "memberOf"))
+    End Sub
+
+    <Fact>
+    Public Sub Create_AttributeValueThatDoesNotConvert_IsAWarning_AndTheNextAttributesAreStillSet()
+        StartWithTemplate()
+        Dim Pane As frmCreateNewUser = Global_Variables.frmCreateUser
+        For Each Row As String() In {New String() {"Integer", "uidNumber", "1,500"}, New String() {"String", "department", "Sales"}}
+            Dim Attribute As New frmAddADProperties
+            Attribute.Show()
+            Attribute.cboType.SelectedItem = Row(0)
+            Attribute.cboAttribute.Text = Row(1)
+            Attribute.txtValue.Text = Row(2)
+            Attribute.OK_Button.PerformClick()
+        Next
+        Pick("New Template", "Main Site")
+        PickOU("Sales")
+        Pane.strFirst.Text = "John"
+        Pane.strLast.Text = "Smith"
+        Pane.btnCreate.PerformClick()
+
+        Assert.Equal("", Attr("(sAMAccountName=jsmith)", "uidNumber"))
+        Assert.Equal("Sales", Attr("(sAMAccountName=jsmith)", "department"))
+        Assert.EndsWith("Errors Creating User jsmith", LastLogEntry())
+    End Sub
+
+    <Fact>
+    Public Sub Create_WithTheAccountStepUnticked_MakesNoAccount_InAMixedModeDomain()
+        Dim Guid As String = StartWithTemplate()
+        Dim Pane As frmCreateNewUser = Global_Variables.frmCreateUser
+        ' The template's OU variable, named in lower case as it was typed into the Add Variable box.
+        Sql("INSERT INTO TemplateVariables VALUES (?, 'ou', ?)", Guid, SALES)
+        Using Domain As New DirectoryEntry("LDAP://DC=uam,DC=test")
+            Domain.Properties("nTMixedDomain").Value = 1
+            Domain.CommitChanges()
+        End Using
+        ' The domain is loaded again, as Enter in the AD pane's domain box does.
+        Dim Tree As frmTreeView_AD = Global_Variables.frmTreeView
+        Tree.ComboBoxEx1.Text = "uam.test"
+        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Tree.ComboBoxEx1, {New KeyEventArgs(Keys.Enter)})
+        Assert.Equal(Domain_Type.DOMAIN_2K_MIXED, Global_Variables.Domain_Mode)
+        Pick("New Template", "Main Site")
+        Pane.strFirst.Text = "John"
+        Pane.strLast.Text = "Smith"
+        Pane.Create_User_Account.Checked = False
+        Pane.btnCreate.PerformClick()
+
+        Assert.Equal("Finished", Pane.Progress.Text)
+        Assert.Equal(SALES, Pane.strOU.Text)
+        Assert.Null(Attr("(sAMAccountName=jsmith)", "cn"))
+    End Sub
+
     ''' <summary>True when the Highlighter's orange frame is drawn around the box.</summary>
     Private Shared Function Highlighted(ByVal Box As Control) As Boolean
         Using Picture As New Drawing.Bitmap(Box.Parent.Width, Box.Parent.Height)
@@ -283,18 +364,23 @@ Public Class ImportUsersTests
                                All.First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso CType(c, ComboBox).DropDownStyle = ComboBoxStyle.DropDown).Text = FileName
                                CType(All.First(Function(c) TypeOf c Is Button AndAlso c.Text.Replace("&", "") = "Open"), Button).PerformClick()
                            End Sub, Sub() Import.btnBrowse.PerformClick())
-        Dim Grid As DataGridView = Import.DataGridView1
         Dim Names() As ToolStripMenuItem = {Import.FirstNameToolStripMenuItem, Import.LastNameToolStripMenuItem, Import.PasswordToolStripMenuItem, Import.GroupToolStripMenuItem}
         For Column As Integer = 1 To Names.Length
-            Dim Header As Drawing.Rectangle = Grid.GetCellDisplayRectangle(Column, -1, False)
-            Dim Middle As New Drawing.Point(Header.X + Header.Width \ 2, Header.Y + Header.Height \ 2)
-            Cursor.Position = Grid.PointToScreen(Middle)
-            GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _
-                .Invoke(Grid, {New MouseEventArgs(MouseButtons.Right, 1, Middle.X, Middle.Y, 0)})
-            Names(Column - 1).PerformClick()
+            NameColumn(Column, Names(Column - 1))
         Next
         Return Import
     End Function
+
+    ''' <summary>Right-clicks the column's header and picks the item of its menu.</summary>
+    Private Shared Sub NameColumn(ByVal Column As Integer, ByVal Item As ToolStripMenuItem)
+        Dim Grid As DataGridView = Global_Variables.frmImportUsers.DataGridView1
+        Dim Header As Drawing.Rectangle = Grid.GetCellDisplayRectangle(Column, -1, False)
+        Dim Middle As New Drawing.Point(Header.X + Header.Width \ 2, Header.Y + Header.Height \ 2)
+        Cursor.Position = Grid.PointToScreen(Middle)
+        GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _
+            .Invoke(Grid, {New MouseEventArgs(MouseButtons.Right, 1, Middle.X, Middle.Y, 0)})
+        Item.PerformClick()
+    End Sub
 
     Private Shared Sub PickAndImport()
         Pick("New Template", "Main Site")
@@ -307,6 +393,13 @@ Public Class ImportUsersTests
         StartWithTemplate()
         Dim Import As frmImport = OpenFile("Mary,Jones,Pass-1,Sales Team", "Tom,Brown,Pass-2,Engineers")
         Assert.Equal({"", "%FIRSTNAME%", "%LASTNAME%", "%PASSWORD%", "%GROUP%"}, Import.DataGridView1.Columns.Cast(Of DataGridViewColumn).Select(Function(c) c.HeaderText))
+        ' Group picked again on the group column, or the column named back to its default and
+        ' then Group again, still counts one group column.
+        Dim Groups As Short = Global_Variables.ImportGroupNum
+        For Each Item As ToolStripMenuItem In {Import.GroupToolStripMenuItem, Import.IMPORTxToolStripMenuItem, Import.GroupToolStripMenuItem}
+            NameColumn(4, Item)
+        Next
+        Assert.Equal(Groups, Global_Variables.ImportGroupNum)
         Assert.True(Global_Variables.frmCreateUser.btnImport.Enabled)
         Import.btnSelect.PerformClick()
         PickAndImport()
