@@ -14,7 +14,7 @@ Module DomainMode
         Dim strNamingContext As String = ""
         Dim pContainer As ActiveDs.IADsContainer
         Dim dContainer As ActiveDs.IADsContainer
-        Dim DomainMode As ActiveDs.IADs
+        Dim objDomain As ActiveDs.IADs
         Dim strDnsRoot As String = ""
         Dim name1 As String = ""
         Dim strPartitions As String = ""
@@ -42,29 +42,29 @@ Module DomainMode
                 Next
                 dContainer = Nothing
                 pContainer = Nothing
-                DomainMode = GetObject("LDAP://" & DomainName)
-                Mode = CType(DomainMode.Get("nTMixedDomain"), Short)
-                DomainMode = Nothing
+                objDomain = GetObject("LDAP://" & DomainName)
+                Mode = CType(objDomain.Get("nTMixedDomain"), Short)
+                objDomain = Nothing
             Else
-                Mode = 2
+                Mode = eDomainMode.DM_NT4
             End If
 
             ' Any other value leaves Domain_Mode and the status label unchanged.
             Select Case (Mode)
-                Case 0
+                Case eDomainMode.DM_NATIVE
                     frmMain.Instance.lbStatus.Text = "AD Mode"
                     Domain_Mode = Domain_Type.DOMAIN_2K_NATIVE
-                Case 1
+                Case eDomainMode.DM_MIXED
                     frmMain.Instance.lbStatus.Text = "AD Mode."
                     Domain_Mode = Domain_Type.DOMAIN_2K_MIXED
-                Case 2
+                Case eDomainMode.DM_NT4
                     frmMain.Instance.lbStatus.Text = "WinNT: Mode"
                     Domain_Mode = Domain_Type.DOMAIN_WinNT
             End Select
         Catch
-            Mode = 2
+            Mode = eDomainMode.DM_NT4
             Domain_Mode = Domain_Type.DOMAIN_WinNT
-            DomainMode = Nothing
+            objDomain = Nothing
             dContainer = Nothing
             pContainer = Nothing
             root = Nothing

@@ -9,7 +9,7 @@ Module Find_Replace_String
                 Do
                     ' Matching ignores case. The search resumes after the inserted text, so "a-b"
                     ' with "-" to "+" gives "a+b". Short indexes limit this to 32767 characters.
-                    pos = InStr(CType(ndx, Short), Org, frme, CompareMethod.Text)
+                    pos = InStr(ndx, Org, frme, CompareMethod.Text)
                     If pos <> 0 Then
                         ndx = pos + Replace.Length
                         FRString = Org.Substring(0, pos - 1) & Replace & Mid(Org, pos + frme.Length, (Org.Length + Replace.Length - frme.Length))

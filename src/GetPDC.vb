@@ -10,28 +10,22 @@ Module GetPDC
         'DName = Domain Name
 
         Dim DCName As IntPtr
-        Dim retDW As String
-        Dim GrabPDCFromRegistry As String = ""
-        Dim PDC As String
         ' 101 bytes receive the copied name: room for 50 UTF-16 characters with the terminating
         ' null.
         Dim byt(100) As Byte
         Dim RetVal As Integer
-        Dim retds As String
 
         Try
 
 
             'The Machine Name and the Domain Name are passed
             'in Unicode format with a terminating null char.
-            retds = MName & vbNullChar
-            retDW = DName & vbNullChar
-            Dim bytService() As Byte = System.Text.Encoding.Unicode.GetBytes(retds)
-            Dim bytDatabase() As Byte = System.Text.Encoding.Unicode.GetBytes(retDW)
+            Dim bytMachineName() As Byte = System.Text.Encoding.Unicode.GetBytes(MName & vbNullChar)
+            Dim bytDomainName() As Byte = System.Text.Encoding.Unicode.GetBytes(DName & vbNullChar)
 
             'Here we get the DCName in Unicode format. We call the Netapi32.dll to get DCName
             'from Active Directory.
-            RetVal = NetGetDCName(bytService(0), bytDatabase(0), DCName)
+            RetVal = NetGetDCName(bytMachineName(0), bytDomainName(0), DCName)
             ' Any non-zero status returns "Error", the same text as Global_Variables.ERRORS.
             If Not RetVal = 0 Then
                 Return "Error"
@@ -42,9 +36,7 @@ Module GetPDC
             'Free the buffer that NetGetDCName allocated for the DCName pointer
             RetVal = NetApiBufferFree(DCName)
             ' Only the characters before the copied name's terminating null are kept.
-            GrabPDCFromRegistry = System.Text.Encoding.Unicode.GetString(byt).Split(ChrW(0))(0)
-            PDC = GrabPDCFromRegistry
-            Return PDC
+            Return System.Text.Encoding.Unicode.GetString(byt).Split(ChrW(0))(0)
         Catch ex As Exception
             DevComponents.DotNetBar.MessageBoxEx.Show(ex.Message, "Error Getting PDC", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return "Error"

@@ -8,7 +8,7 @@ Module LoadTemplates
     ''' beep and set the status text, unless debugging is on.
     ''' </summary>
     Public Sub LoadTemplate(ByRef TemplateGUID As String, ByVal Master As Boolean)
-        Dim strVariableName As String = ""
+        Dim strVariableValue As String = ""
         Dim iCount As Integer = 0
         Dim cmdString As String
         Dim cn As OleDbConnection
@@ -117,12 +117,12 @@ Module LoadTemplates
                         ' A null value becomes an empty string. The attribute name has no null
                         ' check, and an exception there ends variable loading for this row.
                         If dr2.IsDBNull(dr2.GetOrdinal("Template_Variables_Value")) Then
-                            strVariableName = ""
+                            strVariableValue = ""
                         Else
-                            strVariableName = dr2.GetString(dr2.GetOrdinal("Template_Variables_Value"))
+                            strVariableValue = dr2.GetString(dr2.GetOrdinal("Template_Variables_Value"))
 
                         End If
-                        PGTemplateProperties.Add(New CustomCls.CustomProperty(dr2.GetString(dr2.GetOrdinal("Template_Variables_Attribute")), strVariableName, GetType(System.String), False, True, "Template Variable", "Variables"))
+                        PGTemplateProperties.Add(New CustomCls.CustomProperty(dr2.GetString(dr2.GetOrdinal("Template_Variables_Attribute")), strVariableValue, GetType(System.String), False, True, "Template Variable", "Variables"))
 
                     End While
                     dr2.Close()

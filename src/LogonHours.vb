@@ -12,7 +12,7 @@ Module LogonHours
         Dim BYTESVaule As Byte()
         Dim strTrimmed As String
         Dim Binarystr, TempStr As String
-        Dim bytesToStrip(2) As Char
+        Dim charsToStrip(2) As Char
         'need opposite adjustment from the timezone difference.
         Dim currentTimeZone As TimeZoneInfo
         Dim offset As TimeSpan
@@ -22,9 +22,9 @@ Module LogonHours
         ' BaseUtcOffset leaves out daylight saving, so the shift is the same all year.
         offset = currentTimeZone.BaseUtcOffset
 
-        bytesToStrip(0) = ","
-        bytesToStrip(1) = "."
-        bytesToStrip(2) = " "
+        charsToStrip(0) = ","
+        charsToStrip(1) = "."
+        charsToStrip(2) = " "
         aByteArray = New Byte(0 To 20) {}
         BYTESVaule = New Byte(0 To 20) {}
         Binarystr = ""
@@ -43,7 +43,7 @@ Module LogonHours
 
 
         Try
-            strTrimmed = Logon_Time.Trim(bytesToStrip)
+            strTrimmed = Logon_Time.Trim(charsToStrip)
             If strTrimmed.Length <> 168 Then
 
                 Return BYTESVaule

@@ -50,15 +50,15 @@ Module RndPassword
                 End If
                 'counting characters 
                 If mycounter = PASSWORD_LENGTH Then
-                    Dim myFunctTmp1 As Short
-                    For myFunctTmp1 = 1 To PASSWORD_LENGTH
-                        If (Asc(Mid(GeneratePassword, myFunctTmp1, 1)) > 64 And Asc(Mid(GeneratePassword, myFunctTmp1, 1)) < 91) Then 'CAPS
+                    Dim charIndex As Short
+                    For charIndex = 1 To PASSWORD_LENGTH
+                        If (Asc(Mid(GeneratePassword, charIndex, 1)) > 64 And Asc(Mid(GeneratePassword, charIndex, 1)) < 91) Then 'CAPS
                             OUT_HAS_CAPS = 1
-                        ElseIf (Asc(Mid(GeneratePassword, myFunctTmp1, 1)) > 96 And Asc(Mid(GeneratePassword, myFunctTmp1, 1)) < 123) Then 'SMALL
+                        ElseIf (Asc(Mid(GeneratePassword, charIndex, 1)) > 96 And Asc(Mid(GeneratePassword, charIndex, 1)) < 123) Then 'SMALL
                             OUT_HAS_SMALL = 1
-                        ElseIf (Asc(Mid(GeneratePassword, myFunctTmp1, 1)) > 47 And Asc(Mid(GeneratePassword, myFunctTmp1, 1)) < 58) Then 'NUMBER
+                        ElseIf (Asc(Mid(GeneratePassword, charIndex, 1)) > 47 And Asc(Mid(GeneratePassword, charIndex, 1)) < 58) Then 'NUMBER
                             OUT_HAS_NUMBERS = 1
-                        ElseIf (Asc(Mid(GeneratePassword, myFunctTmp1, 1)) > 32 And Asc(Mid(GeneratePassword, myFunctTmp1, 1)) < 47) Then 'SPECIAL
+                        ElseIf (Asc(Mid(GeneratePassword, charIndex, 1)) > 32 And Asc(Mid(GeneratePassword, charIndex, 1)) < 47) Then 'SPECIAL
                             OUT_HAS_SPECIAL = 1
                         End If
                     Next

@@ -27,7 +27,7 @@ Module SetNTFS
         ''' Looks up the account and returns its SID as text in the standard "S-1-..." form, or
         ''' Nothing if the lookup fails. Callers test the result with IsNullOrEmpty.
         ''' </summary>
-        Function ConvertUsernameToSidString(ByVal i_AccountName As String, Optional ByVal i_Domain As String = "") As String
+        Function ConvertUsernameToSidString(ByVal i_AccountName As String, Optional ByVal i_SystemName As String = "") As String
             ' *** For platform invokation, contains identifier of the authority that issued the account. 
             Dim cchReferencedDomainName As UInt32
             Dim ReferencedDomainName As Text.StringBuilder
@@ -38,23 +38,21 @@ Module SetNTFS
 
             ' The first call passes a zero-size SID buffer so LookupAccountName reports the sizes
             ' it needs in cbSid and cchReferencedDomainName.
-            cbSid = UInt32.Parse("0")
+            cbSid = 0
             ReferencedDomainName = New Text.StringBuilder
-            cchReferencedDomainName = UInt32.Parse(ReferencedDomainName.Capacity)
-            LookupAccountName(i_Domain, i_AccountName, SID, cbSid, ReferencedDomainName, cchReferencedDomainName, peUse)
+            cchReferencedDomainName = ReferencedDomainName.Capacity
+            LookupAccountName(i_SystemName, i_AccountName, SID, cbSid, ReferencedDomainName, cchReferencedDomainName, peUse)
 
             ' Error 122 means those sizes were filled in, so a second call can succeed. Any other
             ' outcome leaves sidString unset.
             If Marshal.GetLastWin32Error = 122 Then
                 '*** 122 = ERROR_INSUFFICIENT_BUFFER
 
-                ReDim SID(cbSid.ToString)
-                ReferencedDomainName.EnsureCapacity(cchReferencedDomainName.ToString)
+                ReDim SID(cbSid)
+                ReferencedDomainName.EnsureCapacity(cchReferencedDomainName)
 
-                If LookupAccountName(i_Domain, i_AccountName, SID, cbSid, ReferencedDomainName, cchReferencedDomainName, peUse) Then
-                    sidString = System.BitConverter.ToString(SID)
-                    Dim sidd As New SecurityIdentifier(SID, 0)
-                    sidString = sidd.ToString
+                If LookupAccountName(i_SystemName, i_AccountName, SID, cbSid, ReferencedDomainName, cchReferencedDomainName, peUse) Then
+                    sidString = New SecurityIdentifier(SID, 0).ToString
                 End If
             End If
 
@@ -65,7 +63,7 @@ Module SetNTFS
         ''' result is therefore not the "S-1-..." form and cannot be passed to
         ''' SecurityIdentifier(String).
         ''' </summary>
-        Function ConvertUsernameToSidByte(ByVal i_AccountName As String, Optional ByVal i_Domain As String = "") As String
+        Function ConvertUsernameToSidByte(ByVal i_AccountName As String, Optional ByVal i_SystemName As String = "") As String
             ' *** For platform invokation, contains identifier of the authority that issued the account. 
             Dim cchReferencedDomainName As UInt32
             Dim ReferencedDomainName As Text.StringBuilder
@@ -74,18 +72,18 @@ Module SetNTFS
             Dim peUse As SID_NAME_USE
             Dim sidString As String
 
-            cbSid = UInt32.Parse("0")
+            cbSid = 0
             ReferencedDomainName = New Text.StringBuilder
-            cchReferencedDomainName = UInt32.Parse(ReferencedDomainName.Capacity)
-            LookupAccountName(i_Domain, i_AccountName, SID, cbSid, ReferencedDomainName, cchReferencedDomainName, peUse)
+            cchReferencedDomainName = ReferencedDomainName.Capacity
+            LookupAccountName(i_SystemName, i_AccountName, SID, cbSid, ReferencedDomainName, cchReferencedDomainName, peUse)
 
             If Marshal.GetLastWin32Error = 122 Then
                 '*** 122 = ERROR_INSUFFICIENT_BUFFER
 
-                ReDim SID(cbSid.ToString)
-                ReferencedDomainName.EnsureCapacity(cchReferencedDomainName.ToString)
+                ReDim SID(cbSid)
+                ReferencedDomainName.EnsureCapacity(cchReferencedDomainName)
 
-                If LookupAccountName(i_Domain, i_AccountName, SID, cbSid, ReferencedDomainName, cchReferencedDomainName, peUse) Then
+                If LookupAccountName(i_SystemName, i_AccountName, SID, cbSid, ReferencedDomainName, cchReferencedDomainName, peUse) Then
                     Dim sidd As New SecurityIdentifier(SID, 0)
                     sidString = System.Text.Encoding.Unicode.GetString(SID)
                 End If
@@ -145,7 +143,7 @@ Module SetNTFS
                 Return False
             End If
 
-            Dim ntAccount As New SecurityIdentifier(sid)
+            Dim accountSid As New SecurityIdentifier(sid)
 
             Try
                 Select Case fNewSetRev
@@ -166,12 +164,12 @@ Module SetNTFS
                 End If
                 Dim dirSecurity As DirectorySecurity = dirInfo.GetAccessControl()
                 If SetOwner = True Then
-                    dirSecurity.SetOwner(ntAccount)
+                    dirSecurity.SetOwner(accountSid)
                 End If
 
                 ' Both inherit flags with PropagationFlags.None make the rule apply to this
                 ' folder, its subfolders and its files.
-                dirSecurity.AddAccessRule(New FileSystemAccessRule(ntAccount, fsr, InheritanceFlags.ObjectInherit Or InheritanceFlags.ContainerInherit, PropagationFlags.None, AccessControlType.Allow))
+                dirSecurity.AddAccessRule(New FileSystemAccessRule(accountSid, fsr, InheritanceFlags.ObjectInherit Or InheritanceFlags.ContainerInherit, PropagationFlags.None, AccessControlType.Allow))
                 If Clear_All = True Then
                     ' Protecting the ACL and passing False drops every inherited rule. Only
                     ' explicit rules, including the one just added, remain.

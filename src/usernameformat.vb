@@ -1,5 +1,5 @@
 Module UserNameFormat
-Public Function UserName(ByVal Formatstring As String, ByRef Text1 As String, ByRef Text2 As String, ByRef Text3 As String) As String
+Public Function UserName(ByVal Formatstring As String, ByRef FirstName As String, ByRef MiddleName As String, ByRef LastName As String) As String
     Dim NumberofLetters, Middlenamelength, Lastnamelength, Result, Firstnameuppercase, FirstNameLowerCase As Short
     Dim Incnumber As String = ""
     Dim itemvalue As String = ""
@@ -40,7 +40,7 @@ Public Function UserName(ByVal Formatstring As String, ByRef Text1 As String, By
                     If NumberofLetters <> 0 Then
                         ' Only the case letter is cut here. The "#" and the digit are dropped by
                         ' the Left(..., Result - 3) splice below, or otherwise by the "#" removal
-                        ' loop. Example: " #U3%first% " becomes " #3%first% ", and with Text1
+                        ' loop. Example: " #U3%first% " becomes " #3%first% ", and with FirstName
                         ' "John" it ends as " JOH ".
                         Formatstring = Left(Formatstring, Result - 3) & Right(Formatstring, Formatstring.Length - Result + 2)
                     Else
@@ -53,13 +53,13 @@ Public Function UserName(ByVal Formatstring As String, ByRef Text1 As String, By
 
                 If NumberofLetters <> 0 Then
                     If Firstnameuppercase <> 0 Then
-                        Formatstring = Left(Formatstring, Result - 3) & UCase(Left(Text1, NumberofLetters)) & Mid(Formatstring, Result + 7, Formatstring.Length)
+                        Formatstring = Left(Formatstring, Result - 3) & UCase(Left(FirstName, NumberofLetters)) & Mid(Formatstring, Result + 7, Formatstring.Length)
                     End If
                     If FirstNameLowerCase <> 0 Then
-                        Formatstring = Left(Formatstring, Result - 3) & LCase(Left(Text1, NumberofLetters)) & Mid(Formatstring, Result + 7, Formatstring.Length)
+                        Formatstring = Left(Formatstring, Result - 3) & LCase(Left(FirstName, NumberofLetters)) & Mid(Formatstring, Result + 7, Formatstring.Length)
                     End If
                     If Firstnameuppercase = 0 And FirstNameLowerCase = 0 Then
-                        Formatstring = Left(Formatstring, Result - 2) & Left(Text1, NumberofLetters) & Mid(Formatstring, Result + 7, Formatstring.Length)
+                        Formatstring = Left(Formatstring, Result - 2) & Left(FirstName, NumberofLetters) & Mid(Formatstring, Result + 7, Formatstring.Length)
                     End If
                 Else
                     ' With no leading digit, the character right after the token is tried as a
@@ -68,25 +68,25 @@ Public Function UserName(ByVal Formatstring As String, ByRef Text1 As String, By
                     NumberofLetters = Val(Mid(Formatstring, Result + 7, 1))
                     If NumberofLetters <> 0 Then
                         If Firstnameuppercase <> 0 Then
-                            Formatstring = Left(Formatstring, Result - 2) & UCase(Right(Text1, NumberofLetters)) & Mid(Formatstring, Result + 8, Formatstring.Length)
+                            Formatstring = Left(Formatstring, Result - 2) & UCase(Right(FirstName, NumberofLetters)) & Mid(Formatstring, Result + 8, Formatstring.Length)
                         End If
                         If FirstNameLowerCase <> 0 Then
-                            Formatstring = Left(Formatstring, Result - 2) & LCase(Right(Text1, NumberofLetters)) & Mid(Formatstring, Result + 8, Formatstring.Length)
+                            Formatstring = Left(Formatstring, Result - 2) & LCase(Right(FirstName, NumberofLetters)) & Mid(Formatstring, Result + 8, Formatstring.Length)
                         End If
                         If Firstnameuppercase = 0 And FirstNameLowerCase = 0 Then
-                            Formatstring = Left(Formatstring, Result - 1) & Right(Text1, NumberofLetters) & Mid(Formatstring, Result + 8, Formatstring.Length)
+                            Formatstring = Left(Formatstring, Result - 1) & Right(FirstName, NumberofLetters) & Mid(Formatstring, Result + 8, Formatstring.Length)
                         End If
 
                     Else
                         ' With neither count given, the whole name is inserted.
                         If Firstnameuppercase <> 0 Then
-                            Formatstring = Left(Formatstring, Result - 1) & UCase(Text1) & Mid(Formatstring, Result + 7, Formatstring.Length)
+                            Formatstring = Left(Formatstring, Result - 1) & UCase(FirstName) & Mid(Formatstring, Result + 7, Formatstring.Length)
                         End If
                         If FirstNameLowerCase <> 0 Then
-                            Formatstring = Left(Formatstring, Result - 1) & LCase(Text1) & Mid(Formatstring, Result + 7, Formatstring.Length)
+                            Formatstring = Left(Formatstring, Result - 1) & LCase(FirstName) & Mid(Formatstring, Result + 7, Formatstring.Length)
                         End If
                         If Firstnameuppercase = 0 And FirstNameLowerCase = 0 Then
-                            Formatstring = Left(Formatstring, Result - 1) & Text1 & Mid(Formatstring, Result + 7, Formatstring.Length)
+                            Formatstring = Left(Formatstring, Result - 1) & FirstName & Mid(Formatstring, Result + 7, Formatstring.Length)
                         End If
                     End If
                 End If
@@ -119,36 +119,36 @@ Public Function UserName(ByVal Formatstring As String, ByRef Text1 As String, By
 
                 If Middlenamelength <> 0 Then
                     If Firstnameuppercase <> 0 Then
-                        Formatstring = Left(Formatstring, Result - 3) & UCase(Left(Text2, Middlenamelength)) & Mid(Formatstring, Result + 8, Formatstring.Length)
+                        Formatstring = Left(Formatstring, Result - 3) & UCase(Left(MiddleName, Middlenamelength)) & Mid(Formatstring, Result + 8, Formatstring.Length)
                     End If
                     If FirstNameLowerCase <> 0 Then
-                        Formatstring = Left(Formatstring, Result - 3) & LCase(Left(Text2, Middlenamelength)) & Mid(Formatstring, Result + 8, Formatstring.Length)
+                        Formatstring = Left(Formatstring, Result - 3) & LCase(Left(MiddleName, Middlenamelength)) & Mid(Formatstring, Result + 8, Formatstring.Length)
                     End If
                     If FirstNameLowerCase = 0 And Firstnameuppercase = 0 Then
-                        Formatstring = Left(Formatstring, Result - 2) & Left(Text2, Middlenamelength) & Mid(Formatstring, Result + 8, Formatstring.Length)
+                        Formatstring = Left(Formatstring, Result - 2) & Left(MiddleName, Middlenamelength) & Mid(Formatstring, Result + 8, Formatstring.Length)
                     End If
 
                 Else
                     Middlenamelength = Val(Mid(Formatstring, Result + 8, 1))
                     If Middlenamelength <> 0 Then
                         If Firstnameuppercase <> 0 Then
-                            Formatstring = Left(Formatstring, Result - 2) & UCase(Right(Text2, Middlenamelength)) & Mid(Formatstring, Result + 9, Formatstring.Length)
+                            Formatstring = Left(Formatstring, Result - 2) & UCase(Right(MiddleName, Middlenamelength)) & Mid(Formatstring, Result + 9, Formatstring.Length)
                         End If
                         If FirstNameLowerCase <> 0 Then
-                            Formatstring = Left(Formatstring, Result - 2) & LCase(Right(Text2, Middlenamelength)) & Mid(Formatstring, Result + 9, Formatstring.Length)
+                            Formatstring = Left(Formatstring, Result - 2) & LCase(Right(MiddleName, Middlenamelength)) & Mid(Formatstring, Result + 9, Formatstring.Length)
                         End If
                         If FirstNameLowerCase = 0 And Firstnameuppercase = 0 Then
-                            Formatstring = Left(Formatstring, Result - 1) & Right(Text2, Middlenamelength) & Mid(Formatstring, Result + 9, Formatstring.Length)
+                            Formatstring = Left(Formatstring, Result - 1) & Right(MiddleName, Middlenamelength) & Mid(Formatstring, Result + 9, Formatstring.Length)
                         End If
                     Else
                         If Firstnameuppercase <> 0 Then
-                            Formatstring = Left(Formatstring, Result - 1) & UCase(Text2) & Mid(Formatstring, Result + 8, Formatstring.Length)
+                            Formatstring = Left(Formatstring, Result - 1) & UCase(MiddleName) & Mid(Formatstring, Result + 8, Formatstring.Length)
                         End If
                         If FirstNameLowerCase <> 0 Then
-                            Formatstring = Left(Formatstring, Result - 1) & LCase(Text2) & Mid(Formatstring, Result + 8, Formatstring.Length)
+                            Formatstring = Left(Formatstring, Result - 1) & LCase(MiddleName) & Mid(Formatstring, Result + 8, Formatstring.Length)
                         End If
                         If FirstNameLowerCase = 0 And Firstnameuppercase = 0 Then
-                            Formatstring = Left(Formatstring, Result - 1) & Text2 & Mid(Formatstring, Result + 8, Formatstring.Length)
+                            Formatstring = Left(Formatstring, Result - 1) & MiddleName & Mid(Formatstring, Result + 8, Formatstring.Length)
                         End If
                     End If
                 End If
@@ -180,36 +180,36 @@ Public Function UserName(ByVal Formatstring As String, ByRef Text1 As String, By
                 End If
                 If Lastnamelength <> 0 Then
                     If Firstnameuppercase <> 0 Then
-                        Formatstring = Left(Formatstring, Result - 3) & UCase(Left(Text3, Lastnamelength)) & Mid(Formatstring, Result + 6, Formatstring.Length)
+                        Formatstring = Left(Formatstring, Result - 3) & UCase(Left(LastName, Lastnamelength)) & Mid(Formatstring, Result + 6, Formatstring.Length)
                     End If
                     If FirstNameLowerCase <> 0 Then
-                        Formatstring = Left(Formatstring, Result - 3) & LCase(Left(Text3, Lastnamelength)) & Mid(Formatstring, Result + 6, Formatstring.Length)
+                        Formatstring = Left(Formatstring, Result - 3) & LCase(Left(LastName, Lastnamelength)) & Mid(Formatstring, Result + 6, Formatstring.Length)
                     End If
                     If FirstNameLowerCase = 0 And Firstnameuppercase = 0 Then
-                        Formatstring = Left(Formatstring, Result - 2) & Left(Text3, Lastnamelength) & Mid(Formatstring, Result + 6, Formatstring.Length)
+                        Formatstring = Left(Formatstring, Result - 2) & Left(LastName, Lastnamelength) & Mid(Formatstring, Result + 6, Formatstring.Length)
                     End If
 
                 Else
                     Lastnamelength = Val(Mid(Formatstring, Result + 6, 1))
                     If Lastnamelength <> 0 Then
                         If Firstnameuppercase <> 0 Then
-                            Formatstring = Left(Formatstring, Result - 2) & UCase(Right(Text3, Lastnamelength)) & Mid(Formatstring, Result + 7, Formatstring.Length)
+                            Formatstring = Left(Formatstring, Result - 2) & UCase(Right(LastName, Lastnamelength)) & Mid(Formatstring, Result + 7, Formatstring.Length)
                         End If
                         If FirstNameLowerCase <> 0 Then
-                            Formatstring = Left(Formatstring, Result - 2) & LCase(Right(Text3, Lastnamelength)) & Mid(Formatstring, Result + 7, Formatstring.Length)
+                            Formatstring = Left(Formatstring, Result - 2) & LCase(Right(LastName, Lastnamelength)) & Mid(Formatstring, Result + 7, Formatstring.Length)
                         End If
                         If FirstNameLowerCase = 0 And Firstnameuppercase = 0 Then
-                            Formatstring = Left(Formatstring, Result - 1) & Right(Text3, Lastnamelength) & Mid(Formatstring, Result + 7, Formatstring.Length)
+                            Formatstring = Left(Formatstring, Result - 1) & Right(LastName, Lastnamelength) & Mid(Formatstring, Result + 7, Formatstring.Length)
                         End If
                     Else
                         If Firstnameuppercase <> 0 Then
-                            Formatstring = Left(Formatstring, Result - 1) & UCase(Text3) & Mid(Formatstring, Result + 6, Formatstring.Length)
+                            Formatstring = Left(Formatstring, Result - 1) & UCase(LastName) & Mid(Formatstring, Result + 6, Formatstring.Length)
                         End If
                         If FirstNameLowerCase <> 0 Then
-                            Formatstring = Left(Formatstring, Result - 1) & LCase(Text3) & Mid(Formatstring, Result + 6, Formatstring.Length)
+                            Formatstring = Left(Formatstring, Result - 1) & LCase(LastName) & Mid(Formatstring, Result + 6, Formatstring.Length)
                         End If
                         If Firstnameuppercase = 0 And FirstNameLowerCase = 0 Then
-                            Formatstring = Left(Formatstring, Result - 1) & Text3 & Mid(Formatstring, Result + 6, Formatstring.Length)
+                            Formatstring = Left(Formatstring, Result - 1) & LastName & Mid(Formatstring, Result + 6, Formatstring.Length)
                         End If
                     End If
                 End If
