@@ -11,7 +11,7 @@ Module AD_Properties
     Public Function Change_AD(ByVal USR As String) As Boolean
         frmMultiUser.Cursor = System.Windows.Forms.Cursors.WaitCursor
         Dim Copy_AD As Boolean = False
-        Dim ou As DirectoryServices.DirectoryEntry = Nothing
+        Dim userEntry As DirectoryServices.DirectoryEntry = Nothing
         Dim PropCount As Integer
         Dim FileWriter As StreamWriter = Nothing
 
@@ -34,9 +34,9 @@ Module AD_Properties
                 End If
             End If
 
-            ou = New DirectoryServices.DirectoryEntry(USR)
+            userEntry = New DirectoryServices.DirectoryEntry(USR)
 
-            Global_Variables.RET = SET_USER_PROPERTY(ou, FileWriter, PropCount)
+            Global_Variables.RET = SET_USER_PROPERTY(userEntry, FileWriter, PropCount)
 
             If Global_Variables.Logging <> Logging_Mode.None Then FileWriter.Close()
 
@@ -44,15 +44,15 @@ Module AD_Properties
                 If AnyErrors = False Then
                     ' Substring(3) drops the "CN=" prefix of the relative name, so "CN=Jane" logs
                     ' as "Jane".
-                    LogFile.LOG_TAB("GREEN", " AD Property changed for " & ou.Name.Substring(3))
+                    LogFile.LOG_TAB("GREEN", " AD Property changed for " & userEntry.Name.Substring(3))
                     Change_AD = True
                 Else
-                    LogFile.LOG_TAB("YELLOW", " AD Property changed for " & ou.Name.Substring(3) & " - had errors")
+                    LogFile.LOG_TAB("YELLOW", " AD Property changed for " & userEntry.Name.Substring(3) & " - had errors")
                     Change_AD = False
                 End If
             End If
 
-            ou.Dispose()
+            userEntry.Dispose()
             frmMultiUser.Cursor = System.Windows.Forms.Cursors.Default
             Return Not AnyErrors
 
@@ -60,8 +60,8 @@ Module AD_Properties
             If Global_Variables.Logging = Logging_Mode.debugging Then MessageBoxEx.Show(ex.Message() & " - " & ex.Source, "Error with Attributes")
             frmMultiUser.Cursor = System.Windows.Forms.Cursors.Default
             Beep()
-            ' ou is still Nothing if the constructor threw.
-            If Not IsNothing(ou) Then ou.Dispose()
+            ' userEntry is still Nothing if the constructor threw.
+            If Not IsNothing(userEntry) Then userEntry.Dispose()
             ' FileWriter is still Nothing if opening the log threw.
             If Not IsNothing(FileWriter) Then FileWriter.Close()
             Return False

@@ -1,7 +1,7 @@
 ''' <summary>
 ''' One entry of a combo box: the text it shows and the key it stands for. NUTemplate and
 ''' NUSiteName on the Create User pane hold template and site GUIDs; frmMulti_User's coEmail holds
-''' a page number.
+''' an Exchange version number.
 ''' </summary>
 Public Class ComboBoxItem
     Private _Text As String

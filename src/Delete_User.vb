@@ -30,10 +30,10 @@ Module Delete_User
         Dim LastSlashP As Short
         Dim HD As Short = 1
         Dim Profileshare As String
-        Dim MandProfile As String = ""
+        Dim ProfileFolder As String = ""
         Dim HomeLocalDir As String = ""
         Dim PrfLocalDir As String = ""
-        Dim dom As Boolean = False
+        Dim Succeeded As Boolean = False
         Dim UAMUSER As String = ""
 
         'Establish connection and read each row from the UAM.mdb database into our powershell field.
@@ -82,11 +82,11 @@ Module Delete_User
         Dim Tmp_dir As String = ""
         Dim Dir_PrDir As String = ""
         Dim Tmpp_dir As String = ""
-        Dim tempprofile As String = ""
+        Dim HomeFolder As String = ""
         Dim tempshare As String
         Dim x_Msg As String = ""
         Dim RunCmd As String = ""
-        Dim DisplayName As String = ""
+        Dim AccountName As String = ""
         Dim ExchPScript As String = ""
         Dim ExchPshServer As String = ""
         Dim Idx As Integer
@@ -102,10 +102,10 @@ Module Delete_User
 
                 If Domain_Mode = Domain_Type.DOMAIN_WinNT Then
                     ADUser = New DirectoryEntry(User)
-                    DisplayName = ADUser.Properties("Name").Value
+                    AccountName = ADUser.Properties("Name").Value
                 Else
                     ADUser = New DirectoryEntry(User)
-                    DisplayName = ADUser.Properties("samAccountName").Value
+                    AccountName = ADUser.Properties("samAccountName").Value
 
                     If ADUser.Properties.Contains("FullName") Then
                         UserDisplayName = ADUser.Properties("FullName").Value
@@ -158,10 +158,10 @@ Module Delete_User
                             frmMultiUser.Refresh()
                             'Get the Local Share path
                             'Returns Vname ... full local path instead of just the leaf
-                            tempprofile = Find_Upper_Share(sServer, sSharename)
+                            HomeFolder = Find_Upper_Share(sServer, sSharename)
                             ' No parent share covers the home folder. The result is marked partial
                             ' and the run continues.
-                            If tempprofile = Nothing Then
+                            If HomeFolder = Nothing Then
                                 HD = 2
                                 Beep()
                             End If
@@ -174,7 +174,7 @@ Module Delete_User
                             ' server srv and local path D:\Users gives \\srv\D$\Users: the first
                             ' character is the drive letter, and Mid from position 3 keeps the
                             ' rest.
-                            tempprofile = "\\" & sServer & "\" & tempshare.Substring(0, 1) & "$" & Mid(tempshare, 3, tempshare.Length)
+                            HomeFolder = "\\" & sServer & "\" & tempshare.Substring(0, 1) & "$" & Mid(tempshare, 3, tempshare.Length)
                         End If
                     End If
 
@@ -246,10 +246,10 @@ Module Delete_User
                                 frmMultiUser.Refresh()
                                 If Logging <> Logging_Mode.None Then STRM.WriteLine(Today & " " & TimeOfDay & " " & "Admin shares not in use")
                                 'Returns Vname ... full local path instead of just the leaf
-                                MandProfile = Find_Upper_Share(pServer, pSharename)
+                                ProfileFolder = Find_Upper_Share(pServer, pSharename)
                                 ' No parent share covers the profile folder. The result is marked
                                 ' partial and the run continues.
-                                If MandProfile = Nothing Then
+                                If ProfileFolder = Nothing Then
                                     HD = 2
                                     Beep()
                                 End If
@@ -257,11 +257,11 @@ Module Delete_User
                             Else
                                 'Returns Vname ... full local path instead of just the leaf
                                 Profileshare = CallAPI_NetShareGetInfo(pServer, pSharename)
-                                MandProfile = "\\" & pServer & "\" & Profileshare.Substring(0, 1) & "$" & Mid(Profileshare, 3, Profileshare.Length)
+                                ProfileFolder = "\\" & pServer & "\" & Profileshare.Substring(0, 1) & "$" & Mid(Profileshare, 3, Profileshare.Length)
                             End If
 
                             If Logging <> Logging_Mode.None Then
-                                STRM.WriteLine(Today & " " & TimeOfDay & " Profile Dir Path :" & MandProfile)
+                                STRM.WriteLine(Today & " " & TimeOfDay & " Profile Dir Path :" & ProfileFolder)
                             End If
                         End If
                     End If
@@ -322,7 +322,7 @@ Module Delete_User
                                 ' The profile share is removed only when its name equals the
                                 ' account name. A profile share used by other accounts, under
                                 ' another name, is kept.
-                                If pSharename.Length <> 0 And NoneExistent And DisplayName = pSharename Then
+                                If pSharename.Length <> 0 And NoneExistent And AccountName = pSharename Then
                                     Call NetShareDel(pServer, pSharename, 0)
                                     If Logging <> Logging_Mode.None Then
                                         STRM.WriteLine(Today & " " & TimeOfDay & " Deleted Share: " & pSharename)
@@ -381,7 +381,7 @@ Module Delete_User
                                 ' Placeholders are filled in before %DC%, so %DC% is replaced only
                                 ' when that row has a non-empty DC value.
                                 com = FRString(com, "%Domain%", WinNTDomainName)
-                                com = FRString(com, "%Username%", DisplayName)
+                                com = FRString(com, "%Username%", AccountName)
                             End If
                             If Not PSReader.IsDBNull(PSReader.GetOrdinal("DC")) Then
                                 If PSReader.GetString(PSReader.GetOrdinal("DC")).Length <> 0 Then
@@ -404,14 +404,14 @@ Module Delete_User
 
                 ' A failed mailbox delete sets HD to 2 but does not stop the account deletion
                 ' below.
-                retval = Exchange_PS(ExchPshServer, DisplayName, ExchPScript, STRM, debug, Idx)
+                retval = Exchange_PS(ExchPshServer, AccountName, ExchPScript, STRM, debug, Idx)
                 If retval = True Then
                     If Logging <> Logging_Mode.None Then STRM.WriteLine(Today & " " & TimeOfDay & " Deleted mail account")
 
                 Else
                     If Logging <> Logging_Mode.None Then STRM.WriteLine(Today & " " & TimeOfDay & " Failed to delete mail account")
                     HD = 2
-                    Call LOG_TAB("RED", "Failed to delete mail account for " & DisplayName)
+                    Call LOG_TAB("RED", "Failed to delete mail account for " & AccountName)
                 End If
             End If
 
@@ -461,7 +461,7 @@ Module Delete_User
                     If Domain_Mode <> Domain_Type.DOMAIN_WinNT Then
                         foundnodes = frmTreeView.TreeView1.Nodes.Find(User, True)
                     Else
-                        foundnodes = frmTreeView.TreeView1.Nodes.Find(DisplayName, True)
+                        foundnodes = frmTreeView.TreeView1.Nodes.Find(AccountName, True)
                     End If
                     ' A node is removed only when exactly one matches, so an ambiguous key leaves
                     ' the tree unchanged.
@@ -485,11 +485,11 @@ Module Delete_User
                     Err_Text = "Deleting folders error "
                     Err_Log = " Deleting folders error "
 
-                    If LastSlash <> 0 And tempprofile <> Nothing Then
+                    If LastSlash <> 0 And HomeFolder <> Nothing Then
                         ' Adds the part of the home path below the share to the share's folder.
                         ' For example, \\srv\D$\Users plus \jdoe (the tail of \\srv\home\jdoe)
                         ' gives \\srv\D$\Users\jdoe. With no parent share found, nothing is deleted.
-                        tempprofile = tempprofile & Mid(HomeLocalDir, LastSlash, HomeLocalDir.Length)
+                        HomeFolder = HomeFolder & Mid(HomeLocalDir, LastSlash, HomeLocalDir.Length)
                     End If
 
                     frmMultiUser.Refresh()
@@ -499,20 +499,20 @@ Module Delete_User
                         If Silent Then
                             ' Silent shows only error dialogs. Both calls delete permanently, and
                             ' a cancel throws, which sets HD to 2 below.
-                            My.Computer.FileSystem.DeleteDirectory(tempprofile.TrimEnd("\"c), FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently, FileIO.UICancelOption.ThrowException)
+                            My.Computer.FileSystem.DeleteDirectory(HomeFolder.TrimEnd("\"c), FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently, FileIO.UICancelOption.ThrowException)
                         Else
-                            My.Computer.FileSystem.DeleteDirectory(tempprofile.TrimEnd("\"c), FileIO.UIOption.AllDialogs, FileIO.RecycleOption.DeletePermanently, FileIO.UICancelOption.ThrowException)
+                            My.Computer.FileSystem.DeleteDirectory(HomeFolder.TrimEnd("\"c), FileIO.UIOption.AllDialogs, FileIO.RecycleOption.DeletePermanently, FileIO.UICancelOption.ThrowException)
                         End If
 
                         If Logging <> Logging_Mode.None Then
-                            STRM.WriteLine(Today & " " & TimeOfDay & " Deleted Dir: " & tempprofile)
+                            STRM.WriteLine(Today & " " & TimeOfDay & " Deleted Dir: " & HomeFolder)
                         End If
 
                     Catch ex As Exception
                         If Logging = Logging_Mode.debugging Then MessageBoxEx.Show(ex.Message & " - " & ex.Source, "Error deleting folder")
                         HD = 2
                         If Logging <> Logging_Mode.None Then
-                            STRM.WriteLine(Today & " " & TimeOfDay & " Error Deleting: " & tempprofile)
+                            STRM.WriteLine(Today & " " & TimeOfDay & " Error Deleting: " & HomeFolder)
                         End If
 
                     End Try
@@ -524,9 +524,9 @@ Module Delete_User
                 ' The profile folder is deleted separately only when its share differs from the
                 ' home share and no mandatory or netlogon profile was found.
                 If (sSharename <> pSharename) And NoneExistent Then
-                    If MandProfile.Length <> 0 Then
+                    If ProfileFolder.Length <> 0 Then
                         If LastSlashP <> 0 Then
-                            MandProfile += Mid(PrfLocalDir, LastSlashP, PrfLocalDir.Length)
+                            ProfileFolder += Mid(PrfLocalDir, LastSlashP, PrfLocalDir.Length)
                             ' When ProfileDeleteUserName is Yes, the path is cut right after the
                             ' first folder that contains the account name. For example,
                             ' \\srv\E$\Profiles\jdoe\v2 with name jdoe becomes
@@ -534,30 +534,30 @@ Module Delete_User
                             If XML.Read_XML_Value(strXMLFile, "Settings/Preferences", "ProfileDeleteUserName", Nothing) = "Yes" Then
                                 ' retval and RET are reused here as character positions, not as
                                 ' success flags or dialog results.
-                                retval = InStr(1, MandProfile, DisplayName, CompareMethod.Text)
+                                retval = InStr(1, ProfileFolder, AccountName, CompareMethod.Text)
                                 If retval <> 0 Then
-                                    RET = InStr(retval, MandProfile, "\", CompareMethod.Text)
-                                    If RET <> 0 Then MandProfile = MandProfile.Substring(0, RET - 1)
+                                    RET = InStr(retval, ProfileFolder, "\", CompareMethod.Text)
+                                    If RET <> 0 Then ProfileFolder = ProfileFolder.Substring(0, RET - 1)
                                 End If
                             End If
                         End If
                         frmMultiUser.Refresh()
                         Try
                             If Silent Then
-                                My.Computer.FileSystem.DeleteDirectory(MandProfile.TrimEnd("\"c), FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently, FileIO.UICancelOption.ThrowException)
+                                My.Computer.FileSystem.DeleteDirectory(ProfileFolder.TrimEnd("\"c), FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently, FileIO.UICancelOption.ThrowException)
                             Else
-                                My.Computer.FileSystem.DeleteDirectory(MandProfile.TrimEnd("\"c), FileIO.UIOption.AllDialogs, FileIO.RecycleOption.DeletePermanently, FileIO.UICancelOption.ThrowException)
+                                My.Computer.FileSystem.DeleteDirectory(ProfileFolder.TrimEnd("\"c), FileIO.UIOption.AllDialogs, FileIO.RecycleOption.DeletePermanently, FileIO.UICancelOption.ThrowException)
                             End If
 
                             If Logging <> Logging_Mode.None Then
-                                STRM.WriteLine(Today & " " & TimeOfDay & " Deleted Dir: " & MandProfile)
+                                STRM.WriteLine(Today & " " & TimeOfDay & " Deleted Dir: " & ProfileFolder)
                             End If
 
                         Catch ex As Exception
                             If Logging = Logging_Mode.debugging Then MessageBoxEx.Show(ex.Message & " - " & ex.Source, "Error deleting folder")
                             HD = 2
                             If Logging <> Logging_Mode.None Then
-                                STRM.WriteLine(Today & " " & TimeOfDay & " Error Deleting: " & MandProfile)
+                                STRM.WriteLine(Today & " " & TimeOfDay & " Error Deleting: " & ProfileFolder)
                             End If
 
                         End Try
@@ -637,28 +637,28 @@ Module Delete_User
                 frmMultiUser.Refresh()
                 If HD = 1 Then
                     LOG_TAB("GREEN", " User " & UAMUSER & " deleted.")
-                    dom = True
+                    Succeeded = True
                 Else
                     LOG_TAB("YELLOW", " User " & UAMUSER & " deleted.")
-                    dom = False
+                    Succeeded = False
                 End If
             Else
                 frmMultiUser.Refresh()
                 If HD = 1 Then
                     If frmMultiUser.chkDelAccount.Checked Then
                         LOG_TAB("GREEN", " User " & UserDisplayName & " deleted.")
-                        dom = True
+                        Succeeded = True
                     Else
                         LOG_TAB("GREEN", " User " & UserDisplayName & " delete function completed.")
-                        dom = True
+                        Succeeded = True
                     End If
                 Else
                     If frmMultiUser.chkDelAccount.Checked Then
                         LOG_TAB("YELLOW", " User " & UserDisplayName & " deleted.")
-                        dom = False
+                        Succeeded = False
                     Else
                         LOG_TAB("YELLOW", " User " & UserDisplayName & " delete function completed.")
-                        dom = False
+                        Succeeded = False
                     End If
                 End If
             End If
@@ -669,9 +669,9 @@ Module Delete_User
         Catch ex As Exception
             If Logging = Logging_Mode.debugging Then MessageBoxEx.Show(ex.Message & " - " & ex.Source, "Error...")
         End Try
-        ' This value replaces the earlier DeleteUser = True, so a deleted account with a failed
-        ' mailbox or folder step still returns False.
-        Return dom
+        ' Succeeded is True only while HD is 1, so a deleted account with a failed mailbox or
+        ' folder step still returns False.
+        Return Succeeded
 
     End Function
 

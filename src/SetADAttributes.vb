@@ -11,7 +11,6 @@ Module SetADAttributes
         Dim DoNotSetAD As Boolean = False
         Dim UPN_Already_Exist_UNABLE_TO_COMMIT As Boolean = False
         Dim strSKIPPROMPT As String = ""
-        Dim strValueNew As String
         Dim strInput As String = ""
         Dim strResults As String
         Dim strDisplayName As String = ""
@@ -89,20 +88,16 @@ Module SetADAttributes
                         strResults = UserNameFormat.UserName(strResults, frmCreateUser.strFirst.Text, frmCreateUser.strMiddle.Text, frmCreateUser.strLast.Text)
 
                         'Construct User Logon Name
-                        strValueNew = "%Domain%"
-                        strResults = Find_Replace_String.FRString(strResults, strValueNew, strDomain)
+                        strResults = Find_Replace_String.FRString(strResults, "%Domain%", strDomain)
                         'get Value for SAMAccountName
-                        strValueNew = "%SAMAccountName%"
-                        strResults = Find_Replace_String.FRString(strResults, strValueNew, SamAccountName)
+                        strResults = Find_Replace_String.FRString(strResults, "%SAMAccountName%", SamAccountName)
                         'Get Value for display name
-                        strValueNew = "%CNName%"
-                        strResults = Find_Replace_String.FRString(strResults, strValueNew, CNname)
+                        strResults = Find_Replace_String.FRString(strResults, "%CNName%", CNname)
                         'Get User Name
                         strDisplayName = DE.Name.ToString
                         strDisplayName = strDisplayName.Replace("cn=", "")
                         strDisplayName = strDisplayName.Replace("CN=", "")
-                        strValueNew = "%UserName%"
-                        strResults = Find_Replace_String.FRString(strResults, strValueNew, strDisplayName)
+                        strResults = Find_Replace_String.FRString(strResults, "%UserName%", strDisplayName)
 
                         'Replace if Any Excel File fields
                         If ImportUser = True Then

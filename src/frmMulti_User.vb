@@ -130,7 +130,7 @@ Public Class frmMulti_User
 #Region "Go Button"
     Private Sub BtnShowUsers_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnShowUsers.Click
         Dim sVal As String = "*"
-        Dim oDocument As DirectoryEntry
+        Dim oRoot As DirectoryEntry
 
         Try
 
@@ -154,8 +154,8 @@ Public Class frmMulti_User
             If Global_Variables.Domain_Mode <> Domain_Type.DOMAIN_WinNT Then
 
 
-                oDocument = New DirectoryEntry("LDAP://" & Global_Variables.strDomain)
-                Dim oSearcher As New DirectorySearcher(oDocument)
+                oRoot = New DirectoryEntry("LDAP://" & Global_Variables.strDomain)
+                Dim oSearcher As New DirectorySearcher(oRoot)
                 ' This matches on SamAccountName. The filter text goes into the LDAP filter
                 ' unescaped, so the * wildcards from the tooltip examples work. FindUser, by
                 ' contrast, escapes its input.
@@ -178,13 +178,13 @@ Public Class frmMulti_User
 
                 oResultsColl.Dispose()
                 oSearcher.Dispose()
-                oDocument.Dispose()
+                oRoot.Dispose()
             Else
-                oDocument = New DirectoryEntry("WinNT://" & Global_Variables.strDomain)
+                oRoot = New DirectoryEntry("WinNT://" & Global_Variables.strDomain)
 
                 Dim oChildDirEntry As DirectoryEntry
 
-                For Each oChildDirEntry In oDocument.Children
+                For Each oChildDirEntry In oRoot.Children
 
                     ' WinNT enumerates every child of the domain, so only entries of class "User"
                     ' are kept.
@@ -195,7 +195,7 @@ Public Class frmMulti_User
                 Next
 
                 oChildDirEntry.Dispose()
-                oDocument.Dispose()
+                oRoot.Dispose()
 
             End If
 
@@ -216,9 +216,7 @@ Public Class frmMulti_User
 
 #Region "Form Load"
     Private Sub frmMulti_User_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        ' This local shadows the Page field, so reading the version list does not disturb the
-        ' wizard page counter.
-        Dim Page As Integer = 1
+        Dim versionNumber As Integer = 1
 
         Try
             ' Only TabPage1 remains at start. btnNext and btnPrev swap the other pages in and out.
@@ -231,8 +229,8 @@ Public Class frmMulti_User
             If Domain_Mode <> Domain_Type.DOMAIN_WinNT Then
                 Dim newNode As TreeNode = TreeView1.Nodes.Add("root", Global_Variables.strDomain, "World")
 
-                Dim oDocument As New DirectoryEntry("LDAP://" & Global_Variables.strDomain)
-                Dim oSearcher As New DirectorySearcher(oDocument)
+                Dim oRoot As New DirectoryEntry("LDAP://" & Global_Variables.strDomain)
+                Dim oSearcher As New DirectorySearcher(oRoot)
                 oSearcher.Filter = "(|(objectClass=organizationalUnit)(objectClass=container))"
                 oSearcher.SearchScope = SearchScope.OneLevel
                 Dim oResults As SearchResult
@@ -249,7 +247,7 @@ Public Class frmMulti_User
                 ' with key "root".
                 TreeView1.Nodes("Root").Expand()
                 oSearcher.Dispose()
-                oDocument.Dispose()
+                oRoot.Dispose()
 
                 Dim aProp As Object = Nothing
                 AD_Properties.Items.Clear()
@@ -279,7 +277,7 @@ Public Class frmMulti_User
             ' the first one that is missing. The numbering in the settings file must have no gaps.
             Do
                 'retrieve version from xml file
-                Dim result As String = XML.Read_XML_Value(Global_Variables.strXMLFile, "Settings/PowerShell/ExVersions/version" + CStr(Page), "Name", Nothing)
+                Dim result As String = XML.Read_XML_Value(Global_Variables.strXMLFile, "Settings/PowerShell/ExVersions/version" + CStr(versionNumber), "Name", Nothing)
 
                 '<version1>Exchange Server 2007</version1> 
                 'if result is empty then exit loop
@@ -290,9 +288,9 @@ Public Class frmMulti_User
                 End If
 
                 'Add each version button
-                coEmail.Items.Add(New ComboBoxItem(result, CStr(Page)))
+                coEmail.Items.Add(New ComboBoxItem(result, CStr(versionNumber)))
 
-                Page += 1
+                versionNumber += 1
             Loop
 
             lbStatus.Text = "Select Users"
@@ -309,7 +307,7 @@ Public Class frmMulti_User
     Private Sub btnShowGroups_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnShowGroups.Click
         Dim sVal As String = "*"
         Dim mygroup As ListViewItem = New ListViewItem
-        Dim oDocument As DirectoryEntry
+        Dim oRoot As DirectoryEntry
 
         Try
             Me.Cursor = Cursors.WaitCursor
@@ -321,8 +319,8 @@ Public Class frmMulti_User
             If Global_Variables.Domain_Mode <> Domain_Type.DOMAIN_WinNT Then
 
 
-                oDocument = New DirectoryEntry("LDAP://" & Global_Variables.strDomain)
-                Dim oSearcher As New DirectorySearcher(oDocument)
+                oRoot = New DirectoryEntry("LDAP://" & Global_Variables.strDomain)
+                Dim oSearcher As New DirectorySearcher(oRoot)
 
                 If GroupFilter.Text.Length Then
                     sVal = GroupFilter.Text
@@ -343,13 +341,13 @@ Public Class frmMulti_User
                 Next
 
                 oSearcher.Dispose()
-                oDocument.Dispose()
+                oRoot.Dispose()
             Else
-                oDocument = New DirectoryEntry("WinNT://" & Global_Variables.strDomain)
+                oRoot = New DirectoryEntry("WinNT://" & Global_Variables.strDomain)
 
                 Dim oChildDirEntry As DirectoryEntry
 
-                For Each oChildDirEntry In oDocument.Children
+                For Each oChildDirEntry In oRoot.Children
                     If oChildDirEntry.SchemaClassName = "Group" Then
                         GroupList.Items.Add(oChildDirEntry.Path, oChildDirEntry.Name.ToString(), "Group")
                     End If
@@ -357,7 +355,7 @@ Public Class frmMulti_User
                 Next
 
                 oChildDirEntry.Dispose()
-                oDocument.Dispose()
+                oRoot.Dispose()
 
             End If
 
@@ -384,7 +382,6 @@ Public Class frmMulti_User
 
         Dim i As Integer
         Dim Column As DataGridViewColumn
-        Dim DG_UserName As String = ""
 
 
         'First clear the list
@@ -499,8 +496,8 @@ Public Class frmMulti_User
             For i = 0 To UserList.Items.Count - 1
                 If UserList.Items(i).Checked = True Then
                     ' The list item's Name holds the ADsPath, set as the item key when the list
-                    ' was filled. DG_UserName is empty, so the Task cell starts blank.
-                    DataGridView1.Rows.Add(True, ImageList1.Images(0), UserList.Items(i).Text, DG_UserName, UserList.Items(i).Name)
+                    ' was filled. The Task cell starts blank.
+                    DataGridView1.Rows.Add(True, ImageList1.Images(0), UserList.Items(i).Text, "", UserList.Items(i).Name)
                     TotalUsers += 1
                     ' The form repaints for each row so progress shows during a long list.
                     Me.Refresh()
@@ -533,7 +530,7 @@ Public Class frmMulti_User
                         ' ToUpper lets the class name match whether the provider reports "user" or
                         ' "User".
                         If (memberDE.SchemaClassName.ToUpper() = "USER") Then
-                            DataGridView1.Rows.Add(True, ImageList1.Images(0), memberDE.Name.Substring(3), DG_UserName, memberDE.Path)
+                            DataGridView1.Rows.Add(True, ImageList1.Images(0), memberDE.Name.Substring(3), "", memberDE.Path)
                             TotalUsers += 1
                         End If
 
@@ -581,7 +578,7 @@ Public Class frmMulti_User
                 Dim ADSPath As String
                 Dim oResults As SearchResult
                 Dim oResultsColl As SearchResultCollection
-                Dim oDocument As DirectoryEntry
+                Dim oRoot As DirectoryEntry
                 ' The root node's key is "root", not a path, so it maps to the domain's LDAP path
                 ' instead.
                 If n.Name = "root" Then
@@ -590,8 +587,8 @@ Public Class frmMulti_User
                     strNode = n.Name
                 End If
 
-                oDocument = New DirectoryEntry(strNode)
-                Dim oSearcher As New DirectorySearcher(oDocument)
+                oRoot = New DirectoryEntry(strNode)
+                Dim oSearcher As New DirectorySearcher(oRoot)
                 oSearcher.Filter = "(&(objectCategory=person)(objectClass=user))"
                 oSearcher.PropertiesToLoad.Add("SamAccountName")
                 oSearcher.PropertiesToLoad.Add("ADSPATH")
@@ -615,7 +612,7 @@ Public Class frmMulti_User
                     End If
                 Next
 
-                oDocument.Dispose()
+                oRoot.Dispose()
                 oSearcher.Dispose()
                 oResultsColl.Dispose()
 
@@ -763,8 +760,6 @@ Public Class frmMulti_User
 
         Dim row As DataGridViewRow
 
-        Dim DisplayResults As String
-
         Try
 
             'clear the Task column
@@ -834,10 +829,7 @@ Public Class frmMulti_User
             End Select
 
             'Get selected node based of task selection
-            DisplayResults = TreeView2.SelectedNode.Text
-
-
-            Select Case DisplayResults
+            Select Case TreeView2.SelectedNode.Text
 
                 Case "Delete Users"
 
@@ -1261,11 +1253,11 @@ Public Class frmMulti_User
             ' The browse call reads the structure size from this field, so it must match the
             ' marshalled layout.
             bi.Size = Marshal.SizeOf(GetType(Definitions.DsBrowseInfo))
-            bi.PathSize = 256
+            bi.PathSize = Definitions.DsBrowseInfo.MAX_PATH
             bi.Caption = "Move User to OU"
             bi.Title = "Select a OU from the list."
-            bi.ReturnFormat = 1
-            bi.Flags = 589824
+            bi.ReturnFormat = Definitions.LibWrap.ADS_FORMAT_WINDOWS
+            bi.Flags = Definitions.LibWrap.DSBI_ENTIREDIRECTORY
             bi.Root = "LDAP:"
             ' A VB array declared with 256 as its upper bound holds 257 characters, one more than
             ' PathSize.
@@ -1275,7 +1267,7 @@ Public Class frmMulti_User
             retval = Definitions.LibWrap.DsBrowseForContainerW(bi)
             'if Return value is OK then use the selected path
 
-            If retval = 1 Then
+            If retval = Definitions.LibWrap.BrowseStatus.BrowseOk Then
 
                 txtSelectedOU.Text = bi.Path
             Else
@@ -1367,10 +1359,10 @@ Public Class frmMulti_User
 
         Dim selectedUser As ListViewItem
 
-        Dim oDocument As DirectoryEntry
+        Dim oRoot As DirectoryEntry
         Try
-            oDocument = New DirectoryEntry("LDAP://" & Global_Variables.strDomain)
-            Dim oSearcher As New DirectorySearcher(oDocument)
+            oRoot = New DirectoryEntry("LDAP://" & Global_Variables.strDomain)
+            Dim oSearcher As New DirectorySearcher(oRoot)
             oSearcher.Filter = "(&(objectClass=user)(cn=" & EscapeLdapValue(user) & "))"
             oSearcher.SearchScope = SearchScope.Subtree
             oSearcher.PropertiesToLoad.Add("name")
@@ -1385,12 +1377,12 @@ Public Class frmMulti_User
 
                 selectedUser.Checked = True
                 oSearcher.Dispose()
-                oDocument.Dispose()
+                oRoot.Dispose()
 
                 Return True
             Else
                 oSearcher.Dispose()
-                oDocument.Dispose()
+                oRoot.Dispose()
                 Return False
             End If
 
@@ -1435,8 +1427,8 @@ Public Class frmMulti_User
 
         Dim child As TreeNode
         Dim currentNode As TreeNode
-        Dim oDocument As New DirectoryEntry(ADSPath)
-        Dim oSearcher As New DirectorySearcher(oDocument)
+        Dim oRoot As New DirectoryEntry(ADSPath)
+        Dim oSearcher As New DirectorySearcher(oRoot)
         Dim oResults As SearchResult
         Dim oResultsColl As SearchResultCollection
 
@@ -1476,7 +1468,7 @@ Public Class frmMulti_User
             End If
         Finally
             oResultsColl.Dispose()
-            oDocument.Dispose()
+            oRoot.Dispose()
 
             If Not currentNode Is Nothing And currentNode.Name = "root" Then
                 TreeView1.Nodes("root").Expand()
