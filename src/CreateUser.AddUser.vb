@@ -1182,7 +1182,7 @@ Partial Module CreateUser
                         strExchStore = Trim(myDataReader.GetString(myDataReader.GetOrdinal("ExchStore")))
                     End If
                     If Not myDataReader.IsDBNull(myDataReader.GetOrdinal("EX_VERSION")) Then
-                        Ex_Version = CInt(Trim(myDataReader.GetInt32(myDataReader.GetOrdinal("EX_VERSION")))) ' version of Exchange
+                        Ex_Version = myDataReader.GetInt32(myDataReader.GetOrdinal("EX_VERSION")) ' version of Exchange
                     End If
                     If Not myDataReader.IsDBNull(myDataReader.GetOrdinal("ProfileServer")) Then
                         Other_Server = Trim(myDataReader.GetString(myDataReader.GetOrdinal("ProfileServer")))
@@ -1596,7 +1596,7 @@ Partial Module CreateUser
                     If XML.Read_XML_Value(strXMLFile, "Settings/Preferences", "CantChangePassword", "No") = "Yes" Then
                         ' read the account flags and turn on the 'CantChangePassword' bit (64)
                         UF = Global_Variables.USR.Get("UserFlags")
-                        UF_SET = UF Or &H40 ' set the bit on
+                        UF_SET = UF Or UF_PASSWORD_CANT_CHANGE ' set the bit on
                         Global_Variables.USR.Put("UserFlags", UF_SET) 'And write it back to the object
                         If Global_Variables.Logging = Logging_Mode.debugging Then
                             SL.WriteLine(Today & " " & TimeOfDay & " " & "Can't change pwd")
@@ -1607,7 +1607,7 @@ Partial Module CreateUser
                     If XML.Read_XML_Value(strXMLFile, "Settings/Preferences", "PasswordNeverExpire", "No") = "Yes" Then
                         UF = Global_Variables.USR.Get("UserFlags")
                         ' The password never expires flag is 65536
-                        UF_SET = UF Or &H10000
+                        UF_SET = UF Or UF_DONT_EXPIRE_PASSWD
                         'Put these properties into the cache
                         Global_Variables.USR.Put("UserFlags", UF_SET)
                         If Global_Variables.Logging = Logging_Mode.debugging Then
@@ -1924,9 +1924,7 @@ Partial Module CreateUser
         'SET AD ATTRIBUTES USING THE SETADATTRIBUTES MODULE
         If Global_Variables.frmCreateUser.Create_User_Account.Checked = True And Not Global_Variables.Domain_Mode = Domain_Type.DOMAIN_WinNT Then
             Try
-                Dim Attr_Result As String
-                Attr_Result = SetADAttributes.SET_AD_Attributes(deUser, UserID, cn_Duplcate, SL)
-                If Attr_Result = "Yellow" Then
+                If SetADAttributes.SET_AD_Attributes(deUser, UserID, cn_Duplcate, SL) = "Yellow" Then
                     Global_Variables.STOP_ON_WARNING = True
                     Global_Variables.USERWARNING = Global_Variables.USERWARNING + 1  'add to the warning count so that a warning shows when completed
                     Global_Variables.USER_ERROR = ErrorLevel.Yellow
@@ -1972,14 +1970,14 @@ Partial Module CreateUser
                         If Global_Variables.Logging = Logging_Mode.debugging Then
                             SL.WriteLine(Today & " " & TimeOfDay & " " & "Full Displayname:" & FullName)
                         End If
-                        Dim strTreeView As TreeNode()
+                        Dim OUNodes As TreeNode()
                         ' Find matches node keys against the OU text. It returns an empty array,
                         ' not Nothing, when nothing matches. Indexing that array then throws into
                         ' the catch below, which only logs.
-                        strTreeView = Global_Variables.frmTreeView.TreeView1.Nodes.Find(Global_Variables.frmCreateUser.strOU.Text, True)
-                        If IsNothing(strTreeView) = False Then
-                            If strTreeView(0).FirstNode.Text <> "Dummy" Then
-                                strTreeView(0).Nodes.Add("CN=" & cn_Duplcate & "," & objOU2, FullName, "Usern", "userh")
+                        OUNodes = Global_Variables.frmTreeView.TreeView1.Nodes.Find(Global_Variables.frmCreateUser.strOU.Text, True)
+                        If IsNothing(OUNodes) = False Then
+                            If OUNodes(0).FirstNode.Text <> "Dummy" Then
+                                OUNodes(0).Nodes.Add("CN=" & cn_Duplcate & "," & objOU2, FullName, "Usern", "userh")
                                 If Global_Variables.Logging = Logging_Mode.debugging Then
                                     SL.WriteLine(Today & " " & TimeOfDay & " " & "User added.")
                                 End If
@@ -2065,10 +2063,9 @@ Partial Module CreateUser
                     Global_Variables.Err_Log = (" Error Creating Users Profile Dir: " & strProfileFullPath)
                     If Profile_directory.Length <> 0 Then
                         Dim dirInfo As DirectoryInfo
-                        Dim dirInfo2 As DirectoryInfo
                         dirInfo = Directory.CreateDirectory(strProfileFullPath)
                         If Not Temp_Dir2 = Nothing Then
-                            dirInfo2 = Directory.CreateDirectory(Temp_Dir2)
+                            Directory.CreateDirectory(Temp_Dir2)
                         End If
 
                         If dirInfo.Exists Then
@@ -2114,8 +2111,7 @@ Partial Module CreateUser
                         MyDir = FRString(MyDir, "%Username%", UserID) ' first change the username in the string
                         MyDir = FRString(MyDir, "%Server%", strNTSRV)
                         If MyDir.Length > 3 Then
-                            Dim dirInfo2 As DirectoryInfo
-                            dirInfo2 = Directory.CreateDirectory(MyDir)
+                            Directory.CreateDirectory(MyDir)
                             If Global_Variables.Logging <> Logging_Mode.None Then
                                 SL.WriteLine(Today & " " & TimeOfDay & " " & "Created Directory: " & MyDir)
                             End If
@@ -2219,10 +2215,10 @@ Partial Module CreateUser
                     Home_Share_Status = SharedFolder.ShareExistingFolder(Home_sharename, "Home Share", Home_directory, BuildSharePermission(Share_Domain, UserID), strNTSRV)
                 End If
                 ' A share that NetShareAdd refused (a non-zero status) takes the error branch below.
-                If Profile_Share_Status <> 0 Or Home_Share_Status <> 0 Then Share_Status = CType(3, SharedFolder.NET_API_STATUS)
+                If Profile_Share_Status <> SharedFolder.NET_API_STATUS.NERR_Success Or Home_Share_Status <> SharedFolder.NET_API_STATUS.NERR_Success Then Share_Status = CType(3, SharedFolder.NET_API_STATUS)
                 ' A share that was not requested leaves its status at 0, the default, so it does
                 ' not block Completed.
-                If Profile_Share_Status = 0 And Home_Share_Status = 0 Then 'API STATUS OK 0 then write to log
+                If Profile_Share_Status = SharedFolder.NET_API_STATUS.NERR_Success And Home_Share_Status = SharedFolder.NET_API_STATUS.NERR_Success Then 'API STATUS OK 0 then write to log
                     Global_Variables.frmCreateUser.Sharedirs.ForeColor = System.Drawing.Color.Blue
                     Global_Variables.frmCreateUser.Sharedirs.Text = ("Completed")
                     If Create_Profile_Share = True Then
@@ -2448,7 +2444,7 @@ Partial Module CreateUser
                     Global_Variables.frmCreateUser.Progress.Text = ("Creating Mail Account...")      'progress screen on the status bar
                     Global_Variables.frmCreateUser.Refresh()
                     frmMain.Instance.Refresh()
-                    Dim Test As String = ""
+                    Dim strMailboxCmd As String = ""
                     Dim PowerShell_DC As String = ""
                     Dim AD_CMD_DEBUG As Boolean = False
                     ' Without PS_VERSION, only the DC= path is built and logged. retval stays
@@ -2471,7 +2467,7 @@ Partial Module CreateUser
                                     ' CMD CREATE MAILBOX
                                     '=======================================================
                                     If Not myDataReader.IsDBNull(myDataReader.GetOrdinal("CMD_add")) Then
-                                        Test = Trim(myDataReader.GetString(myDataReader.GetOrdinal("CMD_add")))
+                                        strMailboxCmd = Trim(myDataReader.GetString(myDataReader.GetOrdinal("CMD_add")))
                                     End If
                                     If Not myDataReader.IsDBNull(myDataReader.GetOrdinal("DC")) Then
                                         PowerShell_DC = Trim(myDataReader.GetString(myDataReader.GetOrdinal("DC")))
@@ -2492,7 +2488,7 @@ Partial Module CreateUser
                         Else
                             PowerShell_Debug = True
                         End If
-                        PowerShell_Cmd_Full = Trim(Test)
+                        PowerShell_Cmd_Full = Trim(strMailboxCmd)
                         ' Replace Variables
 
                         PowerShell_Cmd_Full = FRString(PowerShell_Cmd_Full, "%EXServer%", strExchsvr)

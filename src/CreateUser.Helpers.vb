@@ -32,12 +32,12 @@ Partial Module CreateUser
            ByVal NEWUSER As String, ByVal sw As StreamWriter) As Boolean
         Try
 
-            Dim strDirectory As String = ""
+            Dim strAccount As String = ""
             Dim strOwner As String = ""
             Dim bSetOwerships As Boolean = False
             Dim strAccess As String = ""
             Dim bReplaceACL As Boolean = False
-            Dim bSetOwner As Boolean = False
+            Dim bClearAll As Boolean = False
             Dim SD As New SetNTFS.SidFunctions
             Dim eRights As Definitions.fNSR
             Dim bFlag As Boolean = True
@@ -55,12 +55,12 @@ Partial Module CreateUser
                     ' Each column is only read when it is not null, so a null Name, Access, Owner
                     ' or Replace keeps the value from the previous row.
                     If Not reader.IsDBNull(reader.GetOrdinal("Name")) Then
-                        strDirectory = Trim(reader.GetString(reader.GetOrdinal("Name")))
+                        strAccount = Trim(reader.GetString(reader.GetOrdinal("Name")))
                         ' Template variables are substituted first, so a template variable named
                         ' Domain or UserName takes the place of the built-in values below.
-                        strDirectory = Replace_Variables(strDirectory)
-                        strDirectory = FRString(strDirectory, "%Domain%", Global_Variables.strDomain)
-                        strDirectory = Trim(FRString(strDirectory, "%UserName%", NEWUSER))
+                        strAccount = Replace_Variables(strAccount)
+                        strAccount = FRString(strAccount, "%Domain%", Global_Variables.strDomain)
+                        strAccount = Trim(FRString(strAccount, "%UserName%", NEWUSER))
                     End If
                     If Not reader.IsDBNull(reader.GetOrdinal("Access")) Then
                         strAccess = Trim(reader.GetString(reader.GetOrdinal("Access")))
@@ -72,13 +72,13 @@ Partial Module CreateUser
                         strOwner = Replace_Variables(strOwner)
                         strOwner = FRString(strOwner, "%username%", NEWUSER)
 
-                        ' Owner uses WinNTDomainName for %Domain%, while the directory name above
+                        ' Owner uses WinNTDomainName for %Domain%, while the account name above
                         ' uses strDomain.
                         strOwner = Trim(FRString(strOwner, "%Domain%", Global_Variables.WinNTDomainName))
 
                         ' Ownership is only taken when the owner text equals the row's substituted
                         ' Name, ignoring case.
-                        If UCase(strOwner) = UCase(strDirectory) Then
+                        If UCase(strOwner) = UCase(strAccount) Then
                             If Global_Variables.Logging <> Logging_Mode.None Then sw.WriteLine(DateAndTime.Today & " " & DateAndTime.TimeOfDay & " Setting Owner of Folder " & Directory & " to " & strOwner)
                             bSetOwerships = True
                         End If
@@ -101,13 +101,13 @@ Partial Module CreateUser
                     If Not reader.IsDBNull(reader.GetOrdinal("Replace")) Then bReplaceACL = reader.GetBoolean(reader.GetOrdinal("Replace"))
 
                     If bFlag Then
-                        ' Replacing the ACL also sets the owner flag for this row.
-                        If bReplaceACL Then bSetOwner = True
-                        bFlag = SD.SetNTFSRights(Server, Directory, strDirectory, eRights, bSetOwner, False, False, bSetOwerships, sw)
+                        ' Replacing the ACL also drops the folder's inherited rules for this row.
+                        If bReplaceACL Then bClearAll = True
+                        bFlag = SD.SetNTFSRights(Server, Directory, strAccount, eRights, bClearAll, False, False, bSetOwerships, sw)
                         If bFlag Then
-                            If Global_Variables.Logging = Logging_Mode.debugging Then sw.WriteLine(DateAndTime.Today & " " & DateAndTime.TimeOfDay & " Set Permissions for " & strDirectory & " - OK")
+                            If Global_Variables.Logging = Logging_Mode.debugging Then sw.WriteLine(DateAndTime.Today & " " & DateAndTime.TimeOfDay & " Set Permissions for " & strAccount & " - OK")
                         Else
-                            If Global_Variables.Logging = Logging_Mode.debugging Then sw.WriteLine(DateAndTime.Today & " " & DateAndTime.TimeOfDay & " Set Permissions for " & strDirectory & " - Error")
+                            If Global_Variables.Logging = Logging_Mode.debugging Then sw.WriteLine(DateAndTime.Today & " " & DateAndTime.TimeOfDay & " Set Permissions for " & strAccount & " - Error")
                             ' One failed row makes the whole result False, but the remaining rows
                             ' are still processed.
                             bSetNTFSRights = False
@@ -115,11 +115,11 @@ Partial Module CreateUser
                             Beep()
                         End If
                     Else
-                        If Global_Variables.Logging = Logging_Mode.debugging Then sw.WriteLine(DateAndTime.Today & " " & DateAndTime.TimeOfDay & " Set Permissions for " & strDirectory & " not setting Permissions to " & strAccess)
+                        If Global_Variables.Logging = Logging_Mode.debugging Then sw.WriteLine(DateAndTime.Today & " " & DateAndTime.TimeOfDay & " Set Permissions for " & strAccount & " not setting Permissions to " & strAccess)
                     End If
-                    ' The per-row flags are reset so one row's owner or ownership setting does not
+                    ' The per-row flags are reset so one row's replace or ownership setting does not
                     ' carry into the next.
-                    bSetOwner = False
+                    bClearAll = False
                     Set_Permissions = True
                     bSetOwerships = False
                     bFlag = True
@@ -287,7 +287,7 @@ Partial Module CreateUser
     Private Function BuildSharePermission(ByVal Server As String, ByVal User As String) As List(Of SharePermissionEntry)
         Try
             Dim Shares As New List(Of SharePermissionEntry)
-            Dim BinaryFieldValue As String
+            Dim strAccountSid As String
             Dim strAccess As String = ""
             Dim strName As String = ""
             Dim WinNTDomainName As String = ""
@@ -323,7 +323,7 @@ Partial Module CreateUser
                     strFullUser = strName.ToUpper.Replace("%USERNAME%", User)
 
                     ' The account name is resolved against Server for every row.
-                    BinaryFieldValue = SD.ConvertUsernameToSidByte(strFullUser, Server).ToString
+                    strAccountSid = SD.ConvertUsernameToSidByte(strFullUser, Server).ToString
 
                     Dim SharePer As SharedFolder.SharePermissions
                     ' Access is substituted here, after it is read, while Name was substituted as
@@ -342,7 +342,7 @@ Partial Module CreateUser
                             SharePer = SharedFolder.SharePermissions.Read
                     End Select
 
-                    Shares.Add(New SharePermissionEntry(Global_Variables.strDomain, BinaryFieldValue, SharePer, True))
+                    Shares.Add(New SharePermissionEntry(Global_Variables.strDomain, strAccountSid, SharePer, True))
 
                     iCounter += 1
                 End While

@@ -14,7 +14,7 @@ Module CreateUserAddGroups
     ''' was found, and plain "Green" or "Yellow" otherwise. sw must be writable whenever Logging is
     ''' not None.
     ''' </summary>
-    Public Function AddUsertoGroups(ByVal ConnectServer As String, ByVal SAMAccountName As UserPrincipal, ByVal sw As StreamWriter) As String
+    Public Function AddUsertoGroups(ByVal ConnectServer As String, ByVal usrPrincipal As UserPrincipal, ByVal sw As StreamWriter) As String
         Dim pt As PrincipalContext
         Dim strGroup As String
         Dim strPrimaryName As String
@@ -42,7 +42,7 @@ Module CreateUserAddGroups
                 Dim sqlstmt As String
                 Dim cmbitem As ComboBoxItem
                 Dim tmpguid As String
-                Dim tmpTemplateGuid As String = Nothing
+                Dim accountTypeGuid As String = Nothing
                 Dim otherGroup As String
                 cmbitem = frmCreateUser.NUTemplate.SelectedItem
                 tmpguid = cmbitem.Value
@@ -52,15 +52,15 @@ Module CreateUserAddGroups
                     ' below must match the order of the ? marks. The parameter names are not used
                     ' for matching.
                     sqlstmt = "SELECT * FROM Groups Where Template_GUID=?" & " OR Template_GUID =?"
-                    tmpTemplateGuid = If(CStr(frmCreateUser.CUTemplates.SelectedNode.Tag), String.Empty)
+                    accountTypeGuid = If(CStr(frmCreateUser.CUTemplates.SelectedNode.Tag), String.Empty)
                 End If
                 Using MyConnection As New OleDbConnection(connectionString)
                     Dim MyCommand As OleDbCommand
                     Dim myReader As OleDbDataReader
                     MyCommand = New OleDbCommand(sqlstmt, MyConnection)
                     MyCommand.Parameters.AddWithValue("Template_GUID", If(tmpguid, String.Empty))
-                    If Not IsNothing(tmpTemplateGuid) Then
-                        MyCommand.Parameters.AddWithValue("Template_GUID2", tmpTemplateGuid)
+                    If Not IsNothing(accountTypeGuid) Then
+                        MyCommand.Parameters.AddWithValue("Template_GUID2", accountTypeGuid)
                     End If
                     MyConnection.Open()
                     myReader = MyCommand.ExecuteReader()
@@ -89,7 +89,7 @@ Module CreateUserAddGroups
                                     If Logging = Logging_Mode.debugging Then
                                         sw.WriteLine(Today & " " & TimeOfDay & " Adding user to: " & gp.Name)
                                     End If
-                                    gp.Members.Add(SAMAccountName)
+                                    gp.Members.Add(usrPrincipal)
                                     gp.Save()
                                 End If
                             Catch ex As Exception
@@ -152,7 +152,7 @@ Module CreateUserAddGroups
                         If Logging = Logging_Mode.debugging Then
                             sw.WriteLine(Today & " " & TimeOfDay & " Adding user to: " & gp.Name)
                         End If
-                        gp.Members.Add(SAMAccountName)
+                        gp.Members.Add(usrPrincipal)
                         gp.Save()
                     End If
                 Catch ex As Exception
@@ -182,7 +182,7 @@ Module CreateUserAddGroups
                                 If Logging = Logging_Mode.debugging Then
                                     sw.WriteLine(Today & " " & TimeOfDay & " Adding user to: " & strGroup)
                                 End If
-                                gp.Members.Add(SAMAccountName)
+                                gp.Members.Add(usrPrincipal)
                                 gp.Save()
                                 gp = Nothing
                                 If Logging <> Logging_Mode.None Then
