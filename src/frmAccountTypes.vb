@@ -11,7 +11,7 @@ Public Class frmAccountTypes
     ''' Adds an account type under the selected category. It saves a row to UAM.mdb, then mirrors
     ''' the node into the user-creation catalog. This only runs when licensed.
     ''' </summary>
-    Private Sub ToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddAccountType.Click
+    Private Sub AddAccountType_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddAccountType.Click
         Try
             'Variables
             Dim typeGuid As Guid = Guid.NewGuid

@@ -45,7 +45,7 @@ Public Class frmAddADProperties
                 Dim com_ As New OleDbCommand("INSERT INTO W2K Values (?, ?, ?);", conn)
                 com_.Parameters.AddWithValue("?", Prop.TAG & "")
                 com_.Parameters.AddWithValue("?", Prop.Name)
-                com_.Parameters.AddWithValue("?", CStr(Prop.Value & ""))
+                com_.Parameters.AddWithValue("?", Prop.Value & "")
                 conn.Open()
                 com_.ExecuteNonQuery()
             End Using

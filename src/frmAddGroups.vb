@@ -15,10 +15,10 @@ Public Class frmAddGroups
 
         Dim strSQL As String = ""
         Dim strPrimaryGroupGuid As String = ""
-        Dim strTempPrimaryGroup As String
+        Dim strTemplate As String
         Dim GuidValue As String
 
-        strTempPrimaryGroup = Global_Variables.frmTemplateProperty_Grid.TemplatePropertyGrid1.Tag
+        strTemplate = Global_Variables.frmTemplateProperty_Grid.TemplatePropertyGrid1.Tag
         GuidValue = ""
 
         ' In WinNT mode the directory lookup for the primary group is skipped.
@@ -71,10 +71,10 @@ Public Class frmAddGroups
         strProvider = Global_Variables.strProvider & Global_Variables.DBPATH & "UAM.mdb;User Id=admin;Password=;"
 
         ' Delete existing items in the group table for this template GUID
-        Dim strDeleteGroup As String
+        Dim strGroupSQL As String
         ' OLE DB parameters are positional, so the names passed to AddWithValue are ignored and
         ' only their order matters.
-        strDeleteGroup = "DELETE * FROM Groups Where Template_GUID=?"
+        strGroupSQL = "DELETE * FROM Groups Where Template_GUID=?"
 
         Dim oConnection As New OleDbConnection(strProvider)
         ' The delete and inserts run in one transaction. If one fails, closing the connection rolls
@@ -84,10 +84,10 @@ Public Class frmAddGroups
             Dim oTransaction As OleDbTransaction = oConnection.BeginTransaction()
 
             Using oConnection2 As New OleDbConnection(strProvider)
-                Dim objCommand As New OleDbCommand(strDeleteGroup, oConnection, oTransaction)
+                Dim objCommand As New OleDbCommand(strGroupSQL, oConnection, oTransaction)
                 ' If() turns a Nothing tag into an empty string so the parameter always has a
                 ' value.
-                objCommand.Parameters.AddWithValue("@Template_GUID", If(strTempPrimaryGroup, ""))
+                objCommand.Parameters.AddWithValue("@Template_GUID", If(strTemplate, ""))
                 objCommand.ExecuteNonQuery()
                 objCommand.Dispose()
 
@@ -100,10 +100,10 @@ Public Class frmAddGroups
                         GuidValue = DataGridView1.Rows(i).Cells(3).Value.ToString
                     End If
                     ' Update DB
-                    strDeleteGroup = "INSERT into Groups VALUES (?,?,?,?);"
+                    strGroupSQL = "INSERT into Groups VALUES (?,?,?,?);"
 
-                    Dim objCommand2 As New OleDbCommand(strDeleteGroup, oConnection, oTransaction)
-                    objCommand2.Parameters.AddWithValue("@Template_GUID", If(strTempPrimaryGroup, ""))
+                    Dim objCommand2 As New OleDbCommand(strGroupSQL, oConnection, oTransaction)
+                    objCommand2.Parameters.AddWithValue("@Template_GUID", If(strTemplate, ""))
                     objCommand2.Parameters.AddWithValue("@GUID", DataGridView1.Rows(i).Cells(3).Value.ToString)
                     objCommand2.Parameters.AddWithValue("@Primary_Group_Guid", GuidValue)
                     objCommand2.Parameters.AddWithValue("@Name", DataGridView1.Rows(i).Cells(0).Value.ToString)
@@ -175,18 +175,18 @@ Public Class frmAddGroups
                 For Each sResult In sr
 
                     ' Security Group Convert
-                    If sResult.Properties("GroupType")(0) And &H80000000 Then
+                    If sResult.Properties("GroupType")(0) And ADS_GROUP_TYPE_SECURITY_ENABLED Then
                         type = "Security Group"
                     Else
                         type = "Distribution Group"
                     End If
 
                     'Group Convert
-                    If sResult.Properties("GroupType")(0) And &H2 Then
+                    If sResult.Properties("GroupType")(0) And ADS_GROUP_TYPE_GLOBAL_GROUP Then
                         type = type & " - Global"
                     End If
                     ' Domain Local Convert
-                    If sResult.Properties("GroupType")(0) And &H4 Then
+                    If sResult.Properties("GroupType")(0) And ADS_GROUP_TYPE_DOMAIN_LOCAL_GROUP Then
                         strTemp = sResult.Properties("adspath")(0)
                         ' InStr returns a nonzero position on a case-insensitive match, so any
                         ' domain-local group whose ADsPath contains "builtin" is labelled builtin
@@ -198,7 +198,7 @@ Public Class frmAddGroups
                         End If
                     End If
                     ' Universal Convert
-                    If sResult.Properties("GroupType")(0) And &H8 Then
+                    If sResult.Properties("GroupType")(0) And ADS_GROUP_TYPE_UNIVERSAL_GROUP Then
                         type = type & " - Universal"
                     End If
 
@@ -322,7 +322,7 @@ Public Class frmAddGroups
                             DataGridView1.Rows.Add(DataGridView2.Rows(i).Cells(0).Value, DataGridView2.Rows(i).Cells(1).Value, DataGridView2.Rows(i).Cells(2).Value, DataGridView2.Rows(i).Cells(3).Value)
                             DataGridView2.Rows.Remove(DataGridView2.Rows(i))
                             ' Find primary group
-                            If objDataReader.GetString(objDataReader.GetOrdinal("Primary_Group_Guid")).ToString = objDataReader.GetString(objDataReader.GetOrdinal("GUID")).ToString Then
+                            If objDataReader.GetString(objDataReader.GetOrdinal("Primary_Group_Guid")) = objDataReader.GetString(objDataReader.GetOrdinal("GUID")) Then
                                 Label2.Text = objDataReader.GetString(objDataReader.GetOrdinal("Name"))
                             End If
                             Exit For

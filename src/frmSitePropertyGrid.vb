@@ -27,10 +27,10 @@ Friend Class frmSitePropertyGrid
             Exit Sub
         End If
         Dim strConnString As String = strProvider & DBPATH & "UAM.mdb" & ";Persist Security Info=False"
-        Dim strConn As New OleDb.OleDbConnection(strConnString)
+        Dim conn As New OleDb.OleDbConnection(strConnString)
 
         Try
-            strConn.Open()
+            conn.Open()
             'get the value by the name e.propertyname as string 
             Select Case e.PropertyName.ToUpper
                 ' Property names not listed leave strField Nothing, which VB compares equal to "",
@@ -72,23 +72,23 @@ Friend Class frmSitePropertyGrid
             If Not strField = "" Then
                 ' Only the fixed field names above are concatenated into the SQL.
                 strUpSQL = "Update Server SET " & strField & "=? Where GUID=?"
-                Dim strcmd1 As New OleDb.OleDbCommand(strUpSQL, strConn)
+                Dim cmd As New OleDb.OleDbCommand(strUpSQL, conn)
                 ' OleDb binds ? by position, so the value must be added before the GUID. A Nothing
                 ' value is saved as an empty string.
-                strcmd1.Parameters.AddWithValue("@Value", If(strValue, ""))
-                strcmd1.Parameters.AddWithValue("@GUID", ServerGUID)
+                cmd.Parameters.AddWithValue("@Value", If(strValue, ""))
+                cmd.Parameters.AddWithValue("@GUID", ServerGUID)
 
-                strcmd1.ExecuteNonQuery() : strcmd1.Dispose()
+                cmd.ExecuteNonQuery() : cmd.Dispose()
 
-                strConn.Close()
+                conn.Close()
                 frmMain.lbStatus.Text = "Changes Saved..."
             Else
                 'value has no equal
-                strConn.Close()
+                conn.Close()
                 Exit Sub
             End If
         Catch ex As Exception
-            strConn.Close()
+            conn.Close()
             MessageBoxEx.Show(ex.Message & " - " & ex.Source)
         End Try
 

@@ -38,12 +38,12 @@ Friend Class frmTemplatePropertyGrid
     End Sub
 
     Private Sub button_Click(sender As Object, e As EventArgs)
-        Dim Template_Value As String = ""
+        Dim TemplateGUID As String = ""
         Dim Template_Attribute = ""
         ' The grid's Tag holds the GUID of the selected template, which keys every row written by
         ' this form.
-        Template_Value = TemplatePropertyGrid1.Tag
-        If String.IsNullOrEmpty(Template_Value) Then
+        TemplateGUID = TemplatePropertyGrid1.Tag
+        If String.IsNullOrEmpty(TemplateGUID) Then
             frmMain.Instance.lbStatus.Text = "No Template selected..."
             Exit Sub
         End If
@@ -62,7 +62,7 @@ Friend Class frmTemplatePropertyGrid
             ' PropertyValueChanging.
             Dim sql As String = "INSERT INTO TemplateVariables Values(?,?,'');"
             Dim cmd As New OleDb.OleDbCommand(sql, tDatabaseConnection)
-            cmd.Parameters.AddWithValue("@GUID", Template_Value)
+            cmd.Parameters.AddWithValue("@GUID", TemplateGUID)
             cmd.Parameters.AddWithValue("@Attribute", Template_Attribute)
             cmd.ExecuteNonQuery()
             cmd.Dispose()
@@ -76,11 +76,11 @@ Friend Class frmTemplatePropertyGrid
     End Sub
 
     Private Sub button2_Click(sender As Object, e As EventArgs)
-        Dim Template_Value As String = ""
+        Dim TemplateGUID As String = ""
         Dim Template_Attribute As String
         Try
-            Template_Value = TemplatePropertyGrid1.Tag
-            If String.IsNullOrEmpty(Template_Value) Then
+            TemplateGUID = TemplatePropertyGrid1.Tag
+            If String.IsNullOrEmpty(TemplateGUID) Then
                 frmMain.Instance.lbStatus.Text = "No Template selected..."
                 Exit Sub
             End If
@@ -99,7 +99,7 @@ Friend Class frmTemplatePropertyGrid
                 ' templates is kept.
                 Dim sql As String = "Delete From TemplateVariables Where GUID=? AND Template_Variables_Attribute=?"
                 Dim cmd As New OleDb.OleDbCommand(sql, tDatabaseConnection)
-                cmd.Parameters.AddWithValue("@GUID", Template_Value)
+                cmd.Parameters.AddWithValue("@GUID", TemplateGUID)
                 cmd.Parameters.AddWithValue("@Attribute", Template_Attribute)
                 cmd.ExecuteNonQuery()
                 cmd.Dispose()
@@ -118,11 +118,11 @@ Friend Class frmTemplatePropertyGrid
     ''' to their own columns.
     ''' </summary>
     Private Sub TemplatePropertyGrid1_PropertyValueChanging(ByVal sender As Object, ByVal e As DevComponents.DotNetBar.PropertyValueChangingEventArgs) Handles TemplatePropertyGrid1.PropertyValueChanging
-        Dim Template_Value As String = TemplatePropertyGrid1.Tag
+        Dim TemplateGUID As String = TemplatePropertyGrid1.Tag
         Dim tConnection As String
         Dim tDatabaseConnection As OleDb.OleDbConnection
         Try
-            If String.IsNullOrEmpty(Template_Value) Then
+            If String.IsNullOrEmpty(TemplateGUID) Then
                 frmMain.Instance.lbStatus.Text = "Select Template First"
                 Exit Sub
             End If
@@ -139,7 +139,7 @@ Friend Class frmTemplatePropertyGrid
                 tCommand.Parameters.AddWithValue("@NewAttribute", e.PropertyName)
                 ' CStr of Nothing gives Nothing, so a cleared value is stored as an empty string.
                 tCommand.Parameters.AddWithValue("@Value", If(CStr(e.NewValue), String.Empty))
-                tCommand.Parameters.AddWithValue("@GUID", Template_Value)
+                tCommand.Parameters.AddWithValue("@GUID", TemplateGUID)
                 tCommand.Parameters.AddWithValue("@Attribute", e.PropertyName)
                 tCommand.ExecuteNonQuery()
                 tCommand.Dispose()
@@ -214,7 +214,7 @@ Friend Class frmTemplatePropertyGrid
                     Dim cmdAED As New OleDb.OleDbCommand(SQLString, tDatabaseConnection)
                     ' A Nothing value is saved as an empty string.
                     cmdAED.Parameters.AddWithValue("@Value", If(tmpValue, String.Empty))
-                    cmdAED.Parameters.AddWithValue("@GUID", Template_Value)
+                    cmdAED.Parameters.AddWithValue("@GUID", TemplateGUID)
                     cmdAED.ExecuteNonQuery()
                     cmdAED.Dispose()
                     tDatabaseConnection.Close()

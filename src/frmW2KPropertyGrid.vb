@@ -61,7 +61,7 @@ Partial Friend Class frmW2KPropertyGrid
                         Else
                             ' Only "true" in any letter case gives True; any other stored text
                             ' gives False.
-                            If dr.GetString(dr.GetOrdinal("Value")).ToString.ToUpper <> "TRUE" Then
+                            If dr.GetString(dr.GetOrdinal("Value")).ToUpper <> "TRUE" Then
                                 newboolean = False
                             Else
                                 newboolean = True
@@ -72,7 +72,7 @@ Partial Friend Class frmW2KPropertyGrid
                         If dr.IsDBNull(dr.GetOrdinal("Value")) Then
                             PGADProperties.Add(New CustomProperty(dr.GetString(dr.GetOrdinal("Attribute")), "", GetType(String), False, True, dr.GetString(dr.GetOrdinal("TYPE")), "AD Other Attributes"))
                         Else
-                            PGADProperties.Add(New CustomProperty(dr.GetString(dr.GetOrdinal("Attribute")), dr.GetString(dr.GetOrdinal("Value")).ToString, GetType(String), False, True, dr.GetString(dr.GetOrdinal("TYPE")), "AD Other Attributes"))
+                            PGADProperties.Add(New CustomProperty(dr.GetString(dr.GetOrdinal("Attribute")), dr.GetString(dr.GetOrdinal("Value")), GetType(String), False, True, dr.GetString(dr.GetOrdinal("TYPE")), "AD Other Attributes"))
                         End If
                     End If
                 End While
@@ -123,18 +123,16 @@ Partial Friend Class frmW2KPropertyGrid
 
                 ' The Short counter limits the loop to 32767 properties.
                 For i As Short = 0 To UAM.Global_Variables.PGADProperties.ItemCount - 1
-                    Dim PropertyvalueString As String
                     ' The INSERT has no column list, so the three values land in W2K's column
                     ' order. That order must match the TYPE, Attribute and Value columns that
                     ' Form_Load reads back.
-                    PropertyvalueString = "INSERT INTO W2K Values (?, ?, ?);"
-                    Dim com_ As OleDbCommand = New OleDbCommand(PropertyvalueString, conn, tr)
+                    Dim com_ As OleDbCommand = New OleDbCommand("INSERT INTO W2K Values (?, ?, ?);", conn, tr)
                     ' OLE DB parameters are positional; the "?" names are ignored, so the order of
                     ' these three calls is what matters. Appending "" turns Nothing into an empty
                     ' string.
                     com_.Parameters.AddWithValue("?", UAM.Global_Variables.PGADProperties(i).TAG & "")
                     com_.Parameters.AddWithValue("?", UAM.Global_Variables.PGADProperties(i).Name & "")
-                    com_.Parameters.AddWithValue("?", CStr(UAM.Global_Variables.PGADProperties(i).Value & ""))
+                    com_.Parameters.AddWithValue("?", UAM.Global_Variables.PGADProperties(i).Value & "")
                     com_.ExecuteNonQuery()
                     com_.Dispose()
                 Next
@@ -166,12 +164,10 @@ Partial Friend Class frmW2KPropertyGrid
             comm_.Dispose()
 
             For i As Short = 0 To UAM.Global_Variables.PGADProperties.ItemCount - 1
-                Dim PropertyvalueString As String
-                PropertyvalueString = "INSERT INTO W2K Values (?, ?, ?);"
-                Dim com_ As OleDbCommand = New OleDbCommand(PropertyvalueString, conn, tr)
+                Dim com_ As OleDbCommand = New OleDbCommand("INSERT INTO W2K Values (?, ?, ?);", conn, tr)
                 com_.Parameters.AddWithValue("?", UAM.Global_Variables.PGADProperties(i).TAG & "")
                 com_.Parameters.AddWithValue("?", UAM.Global_Variables.PGADProperties(i).Name & "")
-                com_.Parameters.AddWithValue("?", CStr(UAM.Global_Variables.PGADProperties(i).Value & ""))
+                com_.Parameters.AddWithValue("?", UAM.Global_Variables.PGADProperties(i).Value & "")
                 com_.ExecuteNonQuery()
                 com_.Dispose()
             Next
