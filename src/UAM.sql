@@ -32,7 +32,7 @@ INSERT INTO Server VALUES ('5D1E7A40S', 'Main Site', 'FS01', '', 'EX01', 'First 
    'First Storage Group', 'Mailbox Database', 1);
 
 -- The mailbox commands run in the Exchange session (CreateUser, Delete_User). %Username% is the
--- SamAccountName when creating and the display name when deleting.
+-- account name (SamAccountName) both when creating and when deleting.
 CREATE TABLE PowerShell (CMD_add TEXT, CMD_DELETE TEXT, DC TEXT, PowerShellServer TEXT, Debug BOOLEAN);
 INSERT INTO PowerShell VALUES ('Enable-Mailbox -Identity ''%Domain%\%Username%'' -Database ''%Database_Name%''',
    'Disable-Mailbox -Identity ''%Username%'' -Confirm:$false', '', 'EX01', 0);
