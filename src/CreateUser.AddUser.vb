@@ -137,7 +137,7 @@ Partial Module CreateUser
         Check_Name_Service = "0"
         TESTREG = False
         Profile_Exist = False
-        Dim Desc_checked As Boolean = False  ' set when the alternate name format has been used
+        Dim AltFormat_Tried As Boolean = False  ' set when the alternate name format has been used
         Base1 = Nothing
         Base2 = Nothing
         ' VariableList is cleared for every run and reloaded only when a template is chosen.
@@ -564,15 +564,15 @@ Partial Module CreateUser
                             Else ' if cn name exists then try the alt cn name
                                 ' Without numbering tokens the AltSetupID format is tried instead.
                                 ' If that format has numbering tokens, it is retried with a higher
-                                ' inc on every pass. If not, Desc_checked makes it a one-time
+                                ' inc on every pass. If not, AltFormat_Tried makes it a one-time
                                 ' attempt, and a second clash ends the run.
                                 NameFormat = XML.Read_XML_Value(strXMLFile, "Settings/NameFormat", "AltSetupID")
-                                If NameFormat <> vbNullString And Desc_checked = False Then
+                                If NameFormat <> vbNullString And AltFormat_Tried = False Then
                                     NameFormat = Replace_Variables(NameFormat)
                                     If InStr(NameFormat, "%n%") <> 0 Or InStr(NameFormat, "%nn%") <> 0 Or InStr(NameFormat, "%nnn%") <> 0 Then
                                         inc = inc + 1
                                     Else
-                                        Desc_checked = True
+                                        AltFormat_Tried = True
                                     End If
                                     If Global_Variables.Logging <> Logging_Mode.None Then
                                         SL.WriteLine(Today & " " & TimeOfDay & " " & "User ID " & cn_Duplcate & " already exists")
@@ -616,9 +616,9 @@ Partial Module CreateUser
                 'CHECK SAMAccountNAME
                 '===============================
                 Global_Variables.Inc_number = False
-                ' Desc_checked and the counter are reset here. Otherwise an alternate CN used
+                ' AltFormat_Tried and the counter are reset here. Otherwise an alternate CN used
                 ' above would block the alternate SamAccountName.
-                Desc_checked = False
+                AltFormat_Tried = False
                 AddUser_EX = 0
                 Do ' Begin loop if names exist and use ALTID  Loop 1
                     AddUser_EX = AddUser_EX + 1
@@ -689,15 +689,15 @@ Partial Module CreateUser
                             ' DO ALT NAMING CONVENTION
                             NameFormat = XML.Read_XML_Value(strXMLFile, "Settings/NameFormat", "AltSamAccountName")
                             NameFormat = Replace_Variables(NameFormat)
-                            ' Desc_checked lets an alternate format without numbering tokens be
+                            ' AltFormat_Tried lets an alternate format without numbering tokens be
                             ' tried once; a second clash ends the run.
-                            If NameFormat <> vbNullString And Desc_checked = False Then ' check if ALT NAME format is not null
+                            If NameFormat <> vbNullString And AltFormat_Tried = False Then ' check if ALT NAME format is not null
                                 'DO INC CODE
                                 NameFormat = Replace_Variables(NameFormat)
                                 If InStr(NameFormat, "%n%") <> 0 Or InStr(NameFormat, "%nn%") <> 0 Or InStr(NameFormat, "%nnn%") <> 0 Then
                                     inc = inc + 1
-                                Else ' if new different name is created then set Desc_checked to true so that it does not loop twice
-                                    Desc_checked = True
+                                Else ' if new different name is created then set AltFormat_Tried to true so that it does not loop twice
+                                    AltFormat_Tried = True
                                 End If
                                 If Global_Variables.Logging <> Logging_Mode.None Then 'write to log that a new name was found
                                     SL.WriteLine(Today & " " & TimeOfDay & " " & "User ID " & UserID & " already exists")
@@ -751,7 +751,7 @@ Partial Module CreateUser
                     End If
                 Loop Until AddUser_EX = 50
                 Global_Variables.Inc_number = False
-                Desc_checked = False
+                AltFormat_Tried = False
                 ' =======================================
                 ' CREATE UPN NAME
                 ' ======================================
@@ -819,11 +819,11 @@ Partial Module CreateUser
                                     ' use the alternate UPN format and set the flag so it is not processed again.
                                     NameFormat = XML.Read_XML_Value(strXMLFile, "Settings/NameFormat", "AltUPN")
                                     NameFormat = Replace_Variables(NameFormat)
-                                    If NameFormat <> vbNullString And Desc_checked = False Then ' check if ALT NAME format is not null
+                                    If NameFormat <> vbNullString And AltFormat_Tried = False Then ' check if ALT NAME format is not null
                                         If InStr(NameFormat, "%n%") <> 0 Or InStr(NameFormat, "%nn%") <> 0 Or InStr(NameFormat, "%nnn%") <> 0 Then
                                             inc = inc + 1
-                                        Else ' if new different name is created then set Desc_checked to true so that it does not loop twice
-                                            Desc_checked = True
+                                        Else ' if new different name is created then set AltFormat_Tried to true so that it does not loop twice
+                                            AltFormat_Tried = True
                                         End If
                                         UPN = UserNameFormat.UserName(NameFormat, Global_Variables.frmCreateUser.strFirst.Text, Global_Variables.frmCreateUser.strMiddle.Text, Global_Variables.frmCreateUser.strLast.Text)
                                         UPN = FRString(UPN, "%Domain%", strDomain)
